@@ -241,8 +241,12 @@ Public Class frmMain
 
     Private Sub NotifyIcon1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NotifyIcon.MouseDoubleClick
         If e.Button = System.Windows.Forms.MouseButtons.Left Then
+            ' Under Mono, showing the minimized window raises SizeChanged before the restore; the
+            ' flag keeps that from hiding it again.
+            blnClosing = True
             Me.Visible = True
             Me.WindowState = FormWindowState.Normal
+            blnClosing = False
         End If
     End Sub
 

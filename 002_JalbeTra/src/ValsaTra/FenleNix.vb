@@ -23,11 +23,11 @@ Namespace  ValsaTra
     ''' </summary>
     Public Overrides Property BackColor() As Color
         Get
-            Return JalbeTra.SyriZa.BackgroundColor
+            Return JalbeTra.ValsaTra.SyriZa.BackgroundColor
         End Get
 
         Set(ByVal Value As Color)
-            MyBase.BackColor = JalbeTra.SyriZa.BackgroundColor
+            MyBase.BackColor = JalbeTra.ValsaTra.SyriZa.BackgroundColor
         End Set
     End Property
 
@@ -44,7 +44,7 @@ Namespace  ValsaTra
     private sub FenleNix_Paint(sender as System.Object, e as system.windows.forms.paintEventArgs) handles me.paint
         ' Draws the gradient over the full client rectangle. The optional border is 10 pixels wide
         ' on each side.
-        JalbeTra.SyriZa.TTRoundFill(JalbeTra.SyriZa.TTFormDarkGrayGraduated, Me.ClientRectangle, e.Graphics)
+        JalbeTra.ValsaTra.SyriZa.TTRoundFill(JalbeTra.ValsaTra.SyriZa.TTFormDarkGrayGraduated, Me.ClientRectangle, e.Graphics)
 
         If (Me.UseBorder) Then
             ControlPaint.DrawBorder(e.Graphics, Me.ClientRectangle, SyriZa.MainColor, 10, ButtonBorderStyle.Solid, SyriZa.MainColor, 10, ButtonBorderStyle.Solid, SyriZa.MainColor, 10, ButtonBorderStyle.Solid, SyriZa.MainColor, 10, ButtonBorderStyle.Solid)
@@ -57,7 +57,7 @@ Namespace  ValsaTra
         Me.InitializeComponent()
 
         'Inizializzo l'Helper
-        JalbeTra.SyriZa.Init()
+        JalbeTra.ValsaTra.SyriZa.Init()
 
         ' Runs after SyriZa.Init so the helper's colours are ready.
         Me.ForeColor = SyriZa.TTFormForeColor

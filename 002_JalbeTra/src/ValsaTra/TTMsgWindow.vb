@@ -34,6 +34,22 @@ Public Class TTMsgWindow
 
 #End Region
 
+  ''' <summary>
+  ''' Takes the title bar, title font and alignment, info font and Info2 place from the designer
+  ''' controls, so that Paint and the Infos setters have them from the start.
+  ''' </summary>
+  Public Sub New()
+    InitializeComponent()
+    colorBarRect = ColorBar.Bounds
+    _titleRect = ColorBar.Bounds
+    _titleFont = ColorBar.Font
+    _titleAlignment = SyriZa.ContentToStringAlignment(ColorBar.TextAlign)
+    ColorBar.BackColor = Color.Transparent
+    DefaultFontVar = Info1.Font
+    Info2Sz = Info2.Size
+    Info2Lc = Info2.Location
+  End Sub
+
 #Region "Size window"
 
   ''' <summary>

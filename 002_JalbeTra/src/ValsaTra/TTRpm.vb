@@ -661,16 +661,16 @@ Public Property MeasureUnitExpFootFont() As Font
         'disegna Title
         If Me.Enabled = True Then
             ' A disabled control draws title and measure unit in grey, ignoring the set colours.
-            e.Graphics.FillPath(New SolidBrush(Me.m_TitleColor), JalbeTra.SyriZa.DrawString(Me.m_Title, Me.m_TitleFont, Me.m_TitleExponent, Me.m_TitleFoot, Me.m_TitleExpFootFont, Me.recTitle, ContentAlignment.MiddleCenter))
+            e.Graphics.FillPath(New SolidBrush(Me.m_TitleColor), JalbeTra.ValsaTra.SyriZa.DrawString(Me.m_Title, Me.m_TitleFont, Me.m_TitleExponent, Me.m_TitleFoot, Me.m_TitleExpFootFont, Me.recTitle, ContentAlignment.MiddleCenter))
         Else
-            e.Graphics.FillPath(Brushes.Gray, JalbeTra.SyriZa.DrawString(Me.m_Title, Me.m_TitleFont, Me.m_TitleExponent, Me.m_TitleFoot, Me.m_TitleExpFootFont, Me.recTitle, ContentAlignment.MiddleCenter))
+            e.Graphics.FillPath(Brushes.Gray, JalbeTra.ValsaTra.SyriZa.DrawString(Me.m_Title, Me.m_TitleFont, Me.m_TitleExponent, Me.m_TitleFoot, Me.m_TitleExpFootFont, Me.recTitle, ContentAlignment.MiddleCenter))
         End If
 
         'disegna MeasureUnit
         If Me.Enabled = True Then
-            e.Graphics.FillPath(New SolidBrush(Me.m_measureUnitColor), JalbeTra.SyriZa.DrawString(Me.m_measureUnit, Me.m_measureUnitFont, Me.m_MeasureUnitExponent, Me.m_MeasureUnitFoot, Me.m_MeasureUnitExpFootFont, Me.recUnit, ContentAlignment.TopLeft))
+            e.Graphics.FillPath(New SolidBrush(Me.m_measureUnitColor), JalbeTra.ValsaTra.SyriZa.DrawString(Me.m_measureUnit, Me.m_measureUnitFont, Me.m_MeasureUnitExponent, Me.m_MeasureUnitFoot, Me.m_MeasureUnitExpFootFont, Me.recUnit, ContentAlignment.TopLeft))
         Else
-            e.Graphics.FillPath(Brushes.Gray, JalbeTra.SyriZa.DrawString(Me.m_measureUnit, Me.m_measureUnitFont, Me.m_MeasureUnitExponent, Me.m_MeasureUnitFoot, Me.m_MeasureUnitExpFootFont, Me.recUnit, ContentAlignment.TopLeft))
+            e.Graphics.FillPath(Brushes.Gray, JalbeTra.ValsaTra.SyriZa.DrawString(Me.m_measureUnit, Me.m_measureUnitFont, Me.m_MeasureUnitExponent, Me.m_MeasureUnitFoot, Me.m_MeasureUnitExpFootFont, Me.recUnit, ContentAlignment.TopLeft))
         End If
 
         Dim previousseparator As Char = "."c
