@@ -336,6 +336,8 @@ Module modComunicationManager
                 Try
 
                     intRead = netStream.Read(buffer, 0, buffer.Length)
+                    ' A read of 0 bytes means the station closed the link.
+                    If intRead = 0 Then Throw New IOException("Station closed the connection")
 
                     msg += Encoding.UTF8.GetString(buffer, 0, intRead)
 
