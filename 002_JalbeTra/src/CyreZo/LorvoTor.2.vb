@@ -9,6 +9,15 @@ Imports System.Text
 Namespace CyreZo
 Partial Public Class LorvoTor
 
+  ''' <summary>
+  ''' Hands the dongle-encrypted key pair of the given software type to SetInternalVariablesKey.
+  ''' That key store is not part of this code base, so there is nothing to hand on: the keys stay
+  ''' empty and the dongle step reports HASP_NOT_FOUND. UseExternalKeyFile signs without it.
+  ''' </summary>
+  Private Shared Sub GetKeyForThisSw(ByVal SwType As SW_TYPE_FOR_KEY)
+    SetInternalVariablesKey(New Byte() {}, New Byte() {})
+  End Sub
+
   'permette di settare le chiavi direttamente in memoria
   Private Shared Sub SetInternalVariablesKey(ByVal KeyPubPriv() As Byte, ByVal keyPub() As Byte)
     ' The assignment replaces the ReDim array, so the field refers to the caller's array, not a

@@ -89,7 +89,7 @@ Public MustInherit Class TTAccPre2File : Inherits TTAccPreFile
         ' this file.
         ErrorsList.Clear()
 
-        ' Reset to True on every read. Nothing in this class sets it to False.
+        ' Reset to True on every read; CompareAccAc2Files sets it False on a mismatch with the twin.
         IsCompatibleWithAliasVar = True
 
         Dim ExtensionFile As String = String.Empty
@@ -276,9 +276,9 @@ Public MustInherit Class TTAccPre2File : Inherits TTAccPreFile
     Public Shadows ReadOnly Property CanInvertFuels() As Boolean
         Get
             If VehicleType = TTVehicle.enVehicleType.MOTORBIKE Then
-                Return CanFuelsBeInverted(FuelOkListMoto)
+                Return MyBase.CanInvertFuels(FuelOkListMoto)
             Else
-                Return CanFuelsBeInverted(FuelOkListAuto)
+                Return MyBase.CanInvertFuels(FuelOkListAuto)
             End If
         End Get
     End Property
@@ -506,6 +506,56 @@ Public MustInherit Class TTAccPre2File : Inherits TTAccPreFile
             TypeOfCheck = CheckType.NOTCOMPARE
         End If
 
+    End Sub
+
+#End Region
+
+#Region "Compare with the MCTC 1 twin"
+
+    ''' <summary>
+    ''' Compares each entry of this file with its MCTC 1 twin by the rules of the compare file, the
+    ''' way TTViewFileMCTC and TTEditListView derive the twin's value through GetPossibleValuesLst
+    ''' (which reads the rules from TTCommonAccPre.FileCompareAccAc2). A twin value that differs
+    ''' makes IsCompatibleWithAlias False and adds ERR_MCTC_SPECIAL_CHECK_UGUALEAC2 for the entry.
+    ''' </summary>
+    Public Sub CompareAccAc2Files(ByVal Rules As TTConfigurationFile, ByVal Twin As TTAccPre1File)
+        If Rules Is Nothing OrElse Twin Is Nothing Then Exit Sub
+        For Each SectionName As String In GetSections()
+            For Each EntryName As String In Me.Item(SectionName)
+                Dim Value As String = Me.Item(SectionName, EntryName)
+                Dim DestSection As String = Nothing
+                Dim DestEntry As String = Nothing
+                Dim Values() As String = Nothing
+                Dim Check As CheckType
+                Dim SourceLen, DestLen As Integer
+                GetPossibleValuesLst(Twin, SectionName, EntryName, Value, DestSection, DestEntry, Values, Check, SourceLen, DestLen)
+                If Check = CheckType.CONDITION Then
+                    ' The condition's values are listed under the entry suffixed by the value it
+                    ' points to, e.g. "X_2".
+                    GetPossibleValuesLst(Twin, SectionName, EntryName & "_" & Me.Item(DestSection, DestEntry), Value, DestSection, DestEntry, Values, Check, SourceLen, DestLen)
+                End If
+                Dim Expected() As String
+                Select Case Check
+                    Case CheckType.NOTCOMPARE
+                        Continue For
+                    Case CheckType.EQUALS, CheckType.EQUALS_ACC
+                        Expected = {Value}
+                    Case CheckType.YEAR
+                        Expected = {If(Value.Length >= 8, Value.Substring(4, 4), Value)}
+                    Case CheckType.LENGTH
+                        Expected = {If(DestLen < SourceLen AndAlso Value.Length > DestLen, Value.Substring(0, DestLen), Value)}
+                    Case CheckType.DIGITS_SUM
+                        ' S counts as 1 and N as 0: "SN3" gives "4".
+                        Expected = {Value.Replace("S", "1").Replace("N", "0").Where(AddressOf Char.IsDigit).Sum(Function(c) Val(c)).ToString}
+                    Case Else
+                        Expected = If(Values, {Value})
+                End Select
+                If Array.IndexOf(Expected, Twin.Item(DestSection, DestEntry)) < 0 Then
+                    IsCompatibleWithAliasVar = False
+                    AddErrorToList(SectionName, EntryName, Value, TTErrorClass.enErrorCode.ERR_MCTC_SPECIAL_CHECK_UGUALEAC2, TTErrorClass.enErrorType.ERROR_TYPE, Twin.FileName)
+                End If
+            Next
+        Next
     End Sub
 
 #End Region

@@ -448,7 +448,7 @@ Namespace CyreZo
     ''' True when the swapped pair (fuel 2, fuel 1) is in FuelList. A missing Alimentazione_2 is
     ''' taken as NESSUNA. First-generation motorbikes never qualify.
     ''' </summary>
-    Default Public ReadOnly Property CanInvertFuels(ByVal FuelList() As TipiCarburante) As Boolean
+    Public ReadOnly Property CanInvertFuels(ByVal FuelList() As TipiCarburante) As Boolean
         Get
             If (Me.MCTCType = enAccPreMCTCType.ACC_MCTC_1 OrElse Me.MCTCType = enAccPreMCTCType.PRE_MCTC_1) Then
                 If (Me.VehicleType = TTVehicle.enVehicleType.MOTORBIKE) Then

@@ -244,7 +244,7 @@ Namespace CyreZo
             CloseFile()
         End Sub
 
-        Public Overridable Shadows Sub WriteToFile()
+        Public Overridable Overloads Sub WriteToFile()
             MyBase.WriteToFile()
         End Sub
 
@@ -1083,7 +1083,7 @@ Bye2:
                     End If
                 End If
             Else
-                FileValue = ConfigDatObject.Item(TmpValue.Index)
+                FileValue = ConfigDatObject.Datif(TmpValue.Index)
             End If
             ' NumChars 250 means from StartIndex to the end. Otherwise the cut is made only if the
             ' whole range fits. "ABCDEFG" with start 2 and 3 chars gives "CDE". With start 5 and 3

@@ -127,7 +127,7 @@ Namespace CyreZo
 		Private ErrorCodeVar As enErrorCode = enErrorCode.UNUSED
 		Private SectionNameVar As String = String.Empty
 		Private EntryNameVar As String = String.Empty
-		Private TypeErrorVar As enErrorType = CyreZo.TTErrorClass.enErrorType.NONE
+		Private TypeErrorVar As enErrorType = enErrorType.NONE
 		Private ErrorFileNameVar As String = String.Empty
 		''' <summary>
 		''' Unlike the fields above, these start as Nothing rather than String.Empty, so readers

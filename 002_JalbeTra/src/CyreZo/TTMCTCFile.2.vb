@@ -7,26 +7,6 @@ Namespace CyreZo
     Partial Public Class TTMCTCFile
         Inherits CyreZo
 
-        Protected CheckFileNameVar As String
-
-        Public Const CODICEANTIFALSIFICAZIONEENTRY As String = "Checksum"
-        Private Const FOTOTARGA As String = "FotoTarga"
-        Private Const DIMENSIONEORIGINALE As String = "DimensioneOriginale"
-
-        ''' <summary>
-        ''' A descriptor has five comma-separated fields: a 0/1 mandatory flag, one type letter, a
-        ''' 0/1 non-repeatable flag, the maximum name length and the maximum value length.
-        ''' </summary>
-        Private Const RegexCheckValueString As String = "^[01]{1}(,)[ABCDEFGHKLMNOPQRSTUVWXYdty]{1}(,)[01]{1}(,)[0-9]{1,}(,)[0-9]{1,}$"
-
-        Private Const SPECIALPOSITIONENTRY As String = "SpecialPositionEntry"
-        Private Const LAST As String = "LAST"
-
-        ''' <summary>
-        ''' This is Shared and has no initializer here, so it is 0 until some code assigns it.
-        ''' </summary>
-        Public Shared MAXLEN_CHECKSUM_ENTRY As Integer
-
         ''' <summary>
         ''' Verifica la presenza di tutte le voci per una determinata sezione
         ''' </summary>
@@ -52,7 +32,6 @@ Namespace CyreZo
                 AddErrorToList(TTErrorClass.enErrorCode.ERR_CHECK_FILE, TTErrorClass.enErrorType.ERROR_TYPE, System.IO.Path.GetFullPath(CheckFileNameVar))
                 Return False
             End If
-
 
             Dim bSomeWarnings As Boolean = False
             Dim found As Boolean

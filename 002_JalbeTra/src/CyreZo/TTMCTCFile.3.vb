@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Text.RegularExpressions
 Imports System.Convert
 Imports System.Collections.Specialized
-Imports JalbeTra.TTErrorClass
+Imports JalbeTra.CyreZo.TTErrorClass
 Imports JalbeTra.TTReflection
 Imports JalbeTra.TTPrinterFile.MPrinterFile
 

@@ -8,15 +8,6 @@ Namespace CyreZo
     Partial Public Class TTMCTCFile
         Inherits CyreZo
 
-        Private ListCheckFileList As ListDictionary
-
-        Private Const MINUS As String = "MINUS"
-        Private Const TRA As String = "TRA"
-        Private Const OUT As String = "OUT"
-        Private Const ABS_DIFF_MINORE_UGUALE As String = "ABS_DIFF_MINORE_UGUALE"
-        Private Const ABS_DIFF_MAGGIORE As String = "ABS_DIFF_MAGGIORE"
-        Private Const DIFF As String = "DIFF"
-
         ''' <summary>
         ''' Resolves the value a check line points to, in this file or in a linked file; returns an
         ''' empty string when no single check can be chosen or the linked file is not loaded.
@@ -30,7 +21,6 @@ Namespace CyreZo
             Dim CheckValues As ArrayList = Nothing
             Dim SignalNameCheckValues As ArrayList = Nothing
             Dim TableOptionsCheckValues As ArrayList
-
 
             'Default Checks analyse 
             TableOptionsCheckValues = Nothing

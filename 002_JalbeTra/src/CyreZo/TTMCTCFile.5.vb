@@ -1,5 +1,5 @@
 Imports System.Collections.Specialized
-Imports JalbeTra.TTErrorClass
+Imports JalbeTra.CyreZo.TTErrorClass
 Namespace CyreZo
 ''' <summary>
 '''    Classe per la gestione dei files *.MCTC.
@@ -260,7 +260,7 @@ Partial Public Class TTMCTCFile
                             Exit Sub
                         End If
                         ' estrazione valori di confronto
-                        Dim checkValues As StringCollection = Nothing
+                        Dim checkValues As ArrayList = Nothing
                         Dim checkTypesValues As ArrayList = Nothing
                         Dim checkDefaultsValues As ArrayList = Nothing
 
@@ -636,7 +636,7 @@ Partial Public Class TTMCTCFile
                                             Exit Sub
                                         End If
                                         ' estrazione valori di confronto
-                                        Dim checkValues As StringCollection = Nothing
+                                        Dim checkValues As ArrayList = Nothing
                                         Dim checkTypesValues As ArrayList = Nothing
                                         Dim checkDefaultsValues As ArrayList = Nothing
 
@@ -703,7 +703,7 @@ Partial Public Class TTMCTCFile
                                         Exit Sub
                                     End If
                                     ' estrazione valori di confronto
-                                    Dim checkValues As StringCollection = Nothing
+                                    Dim checkValues As ArrayList = Nothing
                                     Dim checkTypesValues As ArrayList = Nothing
                                     Dim checkDefaultsValues As ArrayList = Nothing
 

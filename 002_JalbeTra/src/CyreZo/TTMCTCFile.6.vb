@@ -4,54 +4,6 @@ Imports System.Math
 Namespace CyreZo
     Partial Public Class TTMCTCFile : Inherits CyreZo
 
-#Region "Fields"
-
-        Public Property CheckFile As TTConfigurationFile
-
-        Const ABS_DIFF As String = "ABS_DIFF"
-        Const MEAN As String = "MEAN"
-
-        ''' <summary>
-        ''' Section of CheckFile that lists, for each entry, the comma-separated sections that may
-        ''' hold it.
-        ''' </summary>
-        Const LISTOFSECTIONS As String = "ListOfSection"
-
-#End Region
-
-#Region "Aggiunto supporto per ControlliGenerici"
-
-        Const SUBSTRING_UGUALE As String = "SUBSTRING_UGUALE"
-        Const SUBSTRING As String = "SUBSTRING"
-        Const INIZIO_UGUALE As String = "INIZIO_UGUALE"
-        Const INIZIO_DIVERSO As String = "INIZIO_DIVERSO"
-        Const DATA_MAGGIORE As String = "DATA_MAGGIORE"
-        Const DATA_MINORE As String = "DATA_MINORE"
-        Const _AND As String = "AND"
-        Const NOT_AND As String = "NOT_AND"
-        Const PRESENTE As String = "PRESENTE"
-        Const ASSENTE As String = "ASSENTE"
-        Const OBB_ASSECON1RUOTA As String = "OBB_ASSECON1RUOTA"
-        Const OBB_ASSECON2RUOTE As String = "OBB_ASSECON2RUOTE"
-        Const VUOTO_ASSECON1RUOTA As String = "VUOTO_ASSECON1RUOTA"
-        Const VUOTO_ASSECON2RUOTE As String = "VUOTO_ASSECON2RUOTE"
-        Const OBBLIGATORIO As String = "OBBLIGATORIO"
-        Const VUOTO As String = "VUOTO"
-
-        Const LUNGHEZZA_MINORE As String = "LUNGHEZZA_MINORE"
-        Const LUNGHEZZA_MAGGIORE As String = "LUNGHEZZA_MAGGIORE"
-        Const LUNGHEZZA_UGUALE As String = "LUNGHEZZA_UGUALE"
-        Const LUNGHEZZA_DIVERSA As String = "LUNGHEZZA_DIVERSA"
-
-        Const CONFRONTO As String = "CONFRONTO"
-
-        Const DIVERSO_CON_CHAR_SPECIALE As String = "DIVERSO_CON_CHAR_SPECIALE"
-        Const UGUALE_CON_CHAR_SPECIALE As String = "UGUALE_CON_CHAR_SPECIALE"
-
-        Const DIVERSO_CON_CHAR_SPECIALE_2 As String = "DIVERSO_CON_CHAR_SPECIALE_2"
-        Const UGUALE_CON_CHAR_SPECIALE_2 As String = "UGUALE_CON_CHAR_SPECIALE_2"
-#End Region
-
 #Region "Check Conditions Reader"
 
         ''' <summary>
@@ -85,7 +37,6 @@ Namespace CyreZo
                 End If
 
             Next
-
 
             Return True
 

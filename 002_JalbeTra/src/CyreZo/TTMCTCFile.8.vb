@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Data.SqlClient
 
-
 Imports System.Collections.Specialized
 Namespace CyreZo
 'UGUALE = VALORE SINGOLO O SEZIONI
@@ -19,22 +18,12 @@ Partial Public Class TTMCTCFile
     Inherits CyreZo
 
     'CONTENGONO OGGETTI di classi TTMCTCFile!!!
-    Private Const SPECIALCHECKFILES As String = "SpecialCheckFiles"
-    Private Const UGUALE As String = "UGUALE"
-    Private Const MAGGIORE As String = "MAGGIORE"
-    Private Const MINORE As String = "MINORE"
-    Private Const DIVERSO As String = "DIVERSO"
-    Private Const MAGGIORE_UGUALE As String = "MAGGIORE_UGUALE"
-    Private Const MINORE_UGUALE As String = "MINORE_UGUALE"
-    Private Const STRUMENTALE As String = "STRUMENTALE"
-    Private Const MANUALE As String = "MANUALE"
 
     Public Enum enMctcType
         NONE
         MCTC_NET_1
         MCTC_NET_2
     End Enum
-
 
     ''' <summary>
     ''' Each entry of the SpecialCheckFiles section lists alternative extensions separated by "|".

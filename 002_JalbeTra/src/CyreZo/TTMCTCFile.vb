@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Collections.Specialized
-Imports JalbeTra.TTErrorClass
+Imports JalbeTra.CyreZo.TTErrorClass
 
 #If FRAMEWORK_QUAL Then
 Imports ObraTixIng.TTIngClass

@@ -3,7 +3,7 @@ Option Strict On
 
 Imports System.Collections.Specialized
 Imports System.IO
-Imports JalbeTra.TTErrorClass
+Imports JalbeTra.CyreZo.TTErrorClass
 
 Namespace CyreZo
 
