@@ -105,14 +105,55 @@ Namespace CyreZo
 #Region "API"
 
     ''' <summary>
-    ''' With CharSet.Ansi the strings are passed in the system ANSI code page. The function returns
+    ''' Managed profile write, in the code page of MyStreamReader and MyStreamWriter: merges pKeyName=pString into section
+    ''' pAppName of the file, or creates the file. A key is updated in place, a missing key is added
+    ''' at the end of its section and a missing section at the end of the file. Section and key
+    ''' names match case-insensitively, and every line ends with CRLF. Each call writes the file,
+    ''' so a call with pAppName Nothing (the flush) has nothing left to do. The function returns
     ''' False when the write fails.
     ''' </summary>
-    <DllImport("kernel32.dll", EntryPoint:="WritePrivateProfileString", CharSet:=CharSet.Ansi)>
     Protected Shared Function WritePrivateProfileString(ByVal pAppName As String, _
                                                         ByVal pKeyName As String, _
                                                         ByVal pString As String, _
                                                         ByVal pFilename As String) As Boolean
+      If pAppName Is Nothing Then Return True
+      Dim FilePath As String = pFilename.Replace("\"c, Path.DirectorySeparatorChar)
+      Try
+        Dim Lines As New List(Of String)
+        If File.Exists(FilePath) Then
+          Using Reader As New MyStreamReader(FilePath)
+            Lines.AddRange(Reader.ReadToEnd().Split(New String() {vbCrLf, vbLf}, StringSplitOptions.None))
+          End Using
+        End If
+        ' The empty piece after the last line end is not a line.
+        If Lines.Count > 0 AndAlso Lines(Lines.Count - 1).Length = 0 Then Lines.RemoveAt(Lines.Count - 1)
+        Dim NewLine As String = pKeyName & "=" & pString
+        Dim SectionStart As Integer = Lines.FindIndex(Function(l) String.Equals(l.Trim(), "[" & pAppName & "]", StringComparison.OrdinalIgnoreCase))
+        If SectionStart < 0 Then
+          Lines.Add("[" & pAppName & "]")
+          Lines.Add(NewLine)
+        Else
+          Dim InsertAt As Integer = SectionStart + 1
+          Dim i As Integer = SectionStart + 1
+          While i < Lines.Count AndAlso Not Lines(i).TrimStart().StartsWith("[")
+            Dim Equal As Integer = Lines(i).IndexOf("="c)
+            If Equal > 0 AndAlso String.Equals(Lines(i).Substring(0, Equal).Trim(), pKeyName, StringComparison.OrdinalIgnoreCase) Then
+              Lines(i) = NewLine
+              InsertAt = -1
+              Exit While
+            End If
+            If Lines(i).Trim().Length > 0 Then InsertAt = i + 1
+            i += 1
+          End While
+          If InsertAt >= 0 Then Lines.Insert(InsertAt, NewLine)
+        End If
+        Using Writer As New MyStreamWriter(FilePath, False)
+          Writer.Write(String.Join(vbCrLf, Lines) & vbCrLf)
+        End Using
+        Return True
+      Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
+        Return False
+      End Try
     End Function
 
 #End Region
@@ -1470,7 +1511,7 @@ Namespace CyreZo
       SectionString.Append("[")
       SectionString.Append(SectionName)
       SectionString.Append("]")
-      SectionString.Append(Environment.NewLine)
+      SectionString.Append(vbCrLf)
       NameValues = GetEntriesAndValues(SectionName)
       ' Same rule as GetEntriesAndValues: any error or warning already recorded, including one
       ' from an earlier lookup, gives an empty string.
@@ -1482,7 +1523,7 @@ Namespace CyreZo
         SectionString.Append(NameValues.Keys(i))
         SectionString.Append("=")
         SectionString.Append(NameValues.Item(NameValues.Keys(i)))
-        SectionString.Append(Environment.NewLine)
+        SectionString.Append(vbCrLf)
       Next
       Return SectionString.ToString()
     End Function

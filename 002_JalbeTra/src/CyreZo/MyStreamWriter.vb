@@ -12,6 +12,9 @@ Namespace CyreZo
 
         Public Sub New(ByVal FileName As String, ByVal Append As Boolean)
             MyBase.New(FileName, Append, Encoding.GetEncoding(CODE_PAGE))
+            ' WriteLine ends lines with CRLF, as the readers expect, also where the system's
+            ' new line is LF alone.
+            NewLine = vbCrLf
         End Sub
 
     End Class

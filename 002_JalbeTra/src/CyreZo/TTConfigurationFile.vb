@@ -806,7 +806,7 @@ Namespace CyreZo
             ' The Config_Dat object is created once per instance and reused by later fills.
             If UseConfigDatFile AndAlso ConfigDatFileNameVar.Length > 0 AndAlso ConfigDatObject Is Nothing Then
                 ConfigDatObject = New DaldaRex(ConfigDatFileNameVar)
-                If ConfigDatObject.ErrorCode = DaldaRex.enErrorCode.OK Then UseConfigDatFile = True
+                If ConfigDatObject.ErrorCode <> DaldaRex.enErrorCode.OK Then UseConfigDatFile = False
             End If
             If UseConfigDatFile Then
                 'Leggo i valori dal Config_Dat

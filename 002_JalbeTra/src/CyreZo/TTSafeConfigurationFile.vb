@@ -237,14 +237,14 @@ Namespace CyreZo
                         stringBufer.Append("[")
                         stringBufer.Append(sectionList(i))
                         stringBufer.Append("]")
-                        stringBufer.AppendLine()
+                        stringBufer.Append(vbCrLf)
 
                         entryList = Me.Item(sectionList(i))
                         For j = 0 To entryList.Count - 1
                             stringBufer.Append(entryList(j))
                             stringBufer.Append("=")
                             stringBufer.Append(Me.Item(sectionList(i), entryList(j)))
-                            stringBufer.AppendLine()
+                            stringBufer.Append(vbCrLf)
                         Next
                     End If
                 Next
@@ -308,7 +308,8 @@ Namespace CyreZo
             Dim lines As String
             Dim stringBuffer, remainingString As String
 
-            ' Lines must end with CRLF, and the first line must be exactly "[IntegrityChecks]".
+            ' Lines must end with CRLF, and the first line must be exactly "[IntegrityChecks]". The
+            ' constant is qualified because the local checksumSection hides it (names ignore case).
             ' Any other first line, even a blank one, is reported as ERR_FILE_FORMAT at that line
             ' index.
             lines = ReadAllFile
@@ -320,13 +321,13 @@ Namespace CyreZo
 
             For i = 0 To words.Length - 1
                 If Not String.Equals(words(i), vbCrLf) And _
-                   Not String.Equals(words(i), CHECKSUMSECTION) Then
+                   Not String.Equals(words(i), TTSafeConfigurationFile.CHECKSUMSECTION) Then
                     Me.AddErrorToList(i, TTErrorClass.enErrorCode.ERR_FILE_FORMAT, TTErrorClass.enErrorType.ERROR_TYPE)
                     Return
                 End If
 
                 'find index of checksum's section
-                If String.Equals(words(i), CHECKSUMSECTION) Then
+                If String.Equals(words(i), TTSafeConfigurationFile.CHECKSUMSECTION) Then
                     checksumSection = i
                     Exit For
                 End If

@@ -135,15 +135,14 @@ Namespace CyreZo
             sectionBuilder.Append("[")
             sectionBuilder.Append(Me.SectionNameVar)
             sectionBuilder.Append("]")
-            ' Environment.NewLine is CR+LF on Windows, which lets the output be parsed again by
-            ' the string constructor.
-            sectionBuilder.Append(Environment.NewLine)
+            ' CR+LF, which lets the output be parsed again by the string constructor.
+            sectionBuilder.Append(vbCrLf)
 
             For Each kv As KeyValuePair(Of String, String) In Me.EntryAndValueListVar
                 sectionBuilder.Append(kv.Key)
                 sectionBuilder.Append("=")
                 sectionBuilder.Append(kv.Value)
-                sectionBuilder.Append(Environment.NewLine)
+                sectionBuilder.Append(vbCrLf)
             Next
             Return sectionBuilder.ToString
         End Function

@@ -553,8 +553,9 @@ Namespace CyreZo
             Try
                 StartRootPath = Path.GetPathRoot(MyWindowsDir)
             Catch ex As Exception
-                ' Falls back to C:\ if the root of the system directory cannot be read.
-                StartRootPath = "C:\"
+                ' Falls back to the root of the current directory if the root of the system directory
+                ' cannot be read (as under Mono).
+                StartRootPath = Path.GetPathRoot(Directory.GetCurrentDirectory)
             End Try
 
             ' "**" must be tested before "*", because a "**" value also starts with "*".
