@@ -41,7 +41,7 @@ Public Class ConfigurationFileTests
     End Sub
 
     <Fact>
-    Public Sub L13a_MissingFileAndMissingCrLfAreReportedNotThrown()
+    Public Sub L13a_MissingFileSectionOrEntryAndMissingCrLfAreReportedNotThrown()
         Dim missing As New TTConfigurationFile(Path.Combine(dir, "none.ini"))
         missing.ReadFromFile()
         Assert.Contains(TTErrorClass.enErrorCode.ERR_FIND_FILE, Codes(missing))
@@ -49,6 +49,11 @@ Public Class ConfigurationFileTests
         File.WriteAllText(noCrLf.FileName, "[Main]" & vbCrLf & "Name=Bench")
         noCrLf.ReadFromFile()
         Assert.Contains(TTErrorClass.enErrorCode.ERR_FILE_FORMAT, Codes(noCrLf))
+        Dim good As New TTConfigurationFile(Write("b2.ini", "[Main]" & vbLf & "Name=Bench" & vbLf))
+        good.ReadFromFile()
+        Assert.Equal("", good("Nope", "Name"))
+        Assert.Equal("", good("Main", "Nope"))
+        Assert.Equal({TTErrorClass.enErrorCode.ERR_SECTION_NOT_FOUND, TTErrorClass.enErrorCode.ERR_ENTRY_NOT_FOUND}, Codes(good))
     End Sub
 
     <Fact>
