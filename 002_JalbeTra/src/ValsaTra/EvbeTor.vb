@@ -555,6 +555,29 @@ Public Class EvbeTor
 
 #Region " Methods "
 
+    ''' <summary>
+    ''' Feeds one reading. The label always shows it. In FWD_MODE the reading is also stored, with its
+    ''' point: x steps PixelToShift per reading, y runs from the track bar (MinimumValue) up to the
+    ''' horizontal line (MaximumValue), clamped to that range. The bar follows the new point and the
+    ''' curve is redrawn; at the right edge the curve starts again from the left. In STOP_MODE only
+    ''' the label changes, as when the bar browses the history.
+    ''' </summary>
+    Public Sub SetValue(ByVal NewValue As Single)
+        ValueLabel.Text = NewValue.ToString("N", nfi)
+        ReloadValuePosition()
+        If StatusButton <> enStatusButton.FWD_MODE Then Exit Sub
+        If LastIndex > BarValues.Maximum Then LastIndex = 0
+        Dim Bottom As Integer = BarValues.Top
+        Dim Top As Integer = HorizontalLineLocation.Y + HorizontalLine.Height
+        Dim Clamped As Single = Math.Min(Math.Max(NewValue, MinValue), MaxValue)
+        Dim Share As Single = If(MaxValue > MinValue, (Clamped - MinValue) / (MaxValue - MinValue), 0)
+        GraphValues(LastIndex) = NewValue
+        MyPoints(LastIndex) = New PointF(LastIndex * PixelToShiftVar, Bottom - Share * (Bottom - Top))
+        BarValues.Value = LastIndex
+        LastIndex += 1
+        Invalidate()
+    End Sub
+
     Public Sub StopButtonPerformClick()
         StopButton.PerformClick()
     End Sub

@@ -409,6 +409,37 @@ Partial Public Class TTDisplayValue
 
 #End Region
 
+    ''' <summary>
+    ''' Gives the fields their defaults, so that the control paints before a caller sets anything:
+    ''' the string format, the fonts, "----" as value, empty title and unit strings, the value at the
+    ''' bottom centre and the title band a third of the height. Resize recomputes the bands.
+    ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+        sFormat = New StringFormat
+        m_value = "----"
+        m_Title = String.Empty
+        m_TitleExponent = String.Empty
+        m_TitleFoot = String.Empty
+        m_measureUnit = String.Empty
+        m_MeasureUnitExponent = String.Empty
+        m_MeasureUnitFoot = String.Empty
+        m_TitleFont = New Font("Arial", 12, FontStyle.Bold)
+        m_TitleExpFootFont = New Font("Arial", 8, FontStyle.Bold)
+        m_valueFont = New Font("Arial", 36, FontStyle.Bold)
+        m_measureUnitFont = New Font("Arial", 14, FontStyle.Bold)
+        m_MeasureUnitExpFootFont = New Font("Arial", 8, FontStyle.Bold)
+        m_ValueTextAlign = ContentAlignment.BottomCenter
+        m_decimalSeparator = "."c
+        m_TitleForeColor = Color.White
+        m_TitleBackColor = Color.DimGray
+        m_ValueColor = Color.White
+        m_ValueBackColor = Color.Black
+        m_measureUnitColor = Color.White
+        AddHandler Me.Resize, AddressOf TTRpm_Resize
+        LinePosition = Height \ 3
+    End Sub
+
     Private Sub TTRpm_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
         Me.RedrawControl()
     End Sub

@@ -873,6 +873,22 @@ Namespace ValsaTra
         MyBase.OnPaint(pe)
     End Sub
 
+    ''' <summary>
+    ''' Places the axis box of AxisSize in the bottom-right corner of SecondaryContainer.Panel1, 10 px
+    ''' from its edges, so the scale values fit on its left. PtOrigin is the bottom-left corner, PtTop
+    ''' the top of the Y axis and PtRight the end of the X axis. The bar, once it exists, stands in
+    ''' the middle half of the box.
+    ''' </summary>
+    Private Sub CreatePoints()
+        PtRight = New Point(SecondaryContainer.Panel1.Width - 10, SecondaryContainer.Panel1.Height - 10)
+        PtOrigin = New Point(PtRight.X - AxisSizeVar.Width, PtRight.Y)
+        PtTop = New Point(PtOrigin.X, PtOrigin.Y - AxisSizeVar.Height)
+        If Histogram IsNot Nothing Then
+            Histogram.Left = PtOrigin.X + AxisSizeVar.Width \ 4
+            Histogram.Width = AxisSizeVar.Width \ 2
+        End If
+    End Sub
+
     Private Sub ReCreateAxis()
         AxisX.Location = Me.PtOrigin
         AxisX.Width = Me.PtRight.X - Me.PtOrigin.X
@@ -937,6 +953,8 @@ Namespace ValsaTra
         SecondaryContainer.Panel1.Controls.Add(Histogram)
         Histogram.BorderStyle = BorderStyle.Fixed3D
         Histogram.BackColor = Color.Red
+        ' Places the bar in the axis box, which was laid out before the bar existed.
+        CreatePoints()
     End Sub
 
     ''' <summary>

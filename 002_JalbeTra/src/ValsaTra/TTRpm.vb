@@ -468,6 +468,38 @@ Public Property MeasureUnitExpFootFont() As Font
 
     Private cultureNumberFormat As Char
 
+    ''' <summary>
+    ''' Gives the fields their defaults, so that the control paints before a caller sets anything:
+    ''' the string format, the tick and circle brushes in the family's dark grey, the fonts, "----"
+    ''' as value, empty title and unit strings, and the value colours.
+    ''' </summary>
+    Public Sub New()
+        sFormat = New StringFormat
+        TTDarkDarkGray = New SolidBrush(Color.FromArgb(255, 50, 50, 50))
+        _circleBrush = New SolidBrush(Color.FromArgb(255, 50, 50, 50))
+        m_value = "----"
+        m_Title = String.Empty
+        m_TitleExponent = String.Empty
+        m_TitleFoot = String.Empty
+        m_measureUnit = String.Empty
+        m_MeasureUnitExponent = String.Empty
+        m_MeasureUnitFoot = String.Empty
+        m_valueToShowAfterMaximum = String.Empty
+        m_valueToShowBeforeMinimum = String.Empty
+        m_TitleFont = New Font("Arial", 12, FontStyle.Bold)
+        m_TitleExpFootFont = New Font("Arial", 8, FontStyle.Bold)
+        m_valueFont = New Font("Arial", 36, FontStyle.Bold)
+        m_measureUnitFont = New Font("Arial", 14, FontStyle.Bold)
+        m_MeasureUnitExpFootFont = New Font("Arial", 8, FontStyle.Bold)
+        m_decimalSeparator = "."c
+        m_TitleColor = Color.White
+        m_measureUnitColor = Color.White
+        m_ValueColor = Color.White
+        m_ValueColorOverLimit = Color.Red
+        m_ValueColorManual = Color.Yellow
+        InitializeComponent()
+    End Sub
+
     'metodo per permettere l'inserimento di un valore attraverso il codice cliccando sul controllo
     Public Shadows Sub PerformClick()
         ' Opens the same manual-entry box as a click; nothing happens unless CanBeManual is True.
@@ -501,6 +533,8 @@ Public Property MeasureUnitExpFootFont() As Font
     'se clicco sim deve visualizzare la txtbox e resta abilitata fino a che non clicco fuori
     Private Sub inputValue_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Leaving the box discards the typed text; only Enter commits it.
+        ' Under Mono, disposing the focused box raises LostFocus again, so the handler goes first.
+        RemoveHandler CType(sender, TextBox).LostFocus, AddressOf inputValue_LostFocus
         CType(sender, TextBox).Dispose()
         Me.Invalidate()
     End Sub

@@ -543,6 +543,32 @@ Public Class TTTemperature
 #End Region
 
 
+    ''' <summary>
+    ''' Gives the fields their defaults, so that the control paints before a caller sets anything:
+    ''' the fonts, "----" as value, empty title and unit strings, "." as the separator it reads and
+    ''' the current culture's separator it converts to, and the state colours.
+    ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+        m_value = "----"
+        m_Title = String.Empty
+        m_measureUnit = String.Empty
+        m_MeasureUnitExponent = String.Empty
+        m_MeasureUnitFoot = String.Empty
+        m_valueToShowAfterMaximum = String.Empty
+        m_valueToShowBeforeMinimum = String.Empty
+        m_TitleFont = New Font("Arial", 12, FontStyle.Bold)
+        m_valueFont = New Font("Arial", 36, FontStyle.Bold)
+        m_measureUnitFont = New Font("Arial", 14, FontStyle.Bold)
+        m_MeasureUnitExpFootFont = New Font("Arial", 8, FontStyle.Bold)
+        m_decimalSeparator = "."c
+        cultureNumberFormat = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator(0)
+        m_TitleForeColor = Color.White
+        m_valueForeColor = Color.White
+        m_temperatureFixColor = Color.LimeGreen
+        m_colorNeutral = Color.Gray
+    End Sub
+
 #Region "Event handler"
     Private Sub TTTemperature_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
     End Sub
@@ -582,6 +608,8 @@ Public Class TTTemperature
     ''' Leaving the box without pressing Enter discards the typed text.
     ''' </summary>
     Private Sub inputValue_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' Under Mono, disposing the focused box raises LostFocus again, so the handler goes first.
+        RemoveHandler CType(sender, TextBox).LostFocus, AddressOf inputValue_LostFocus
         CType(sender, TextBox).Dispose()
         Me.Invalidate()
     End Sub
