@@ -75,6 +75,7 @@ Public Class ACAsaHostStartTests
 
     <Fact>
     Public Sub A9_MinimizeHidesToTheTrayAndDoubleClickShows()
+        Run(Sub() fx.Host.Activate())
         Press(fx.Host, "Button2")
         Assert.True(WaitFor(Function() Not fx.Host.Visible))
         Dim handler = GetType(frmMain).GetMethod("NotifyIcon1_MouseDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)

@@ -6,6 +6,17 @@ Imports JalbeTra.ValsaTra
 ''' would and painted and taken from the screen.
 ''' </summary>
 Public Class DisplayTests
+    Implements IClassFixture(Of DisplayTests.StageCloser)
+
+    ''' <summary>Closes the form the displays were shown on, once the class is done.</summary>
+    Public Class StageCloser
+        Implements IDisposable
+        Public Sub Dispose() Implements IDisposable.Dispose
+            If stage IsNot Nothing Then Run(Sub() stage.Close())
+            stage = Nothing
+        End Sub
+    End Class
+
     Private Shared stage As FenleNix
 
     ''' <summary>

@@ -408,13 +408,13 @@ Public Class Password
   Private Sub Password_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
     Select Case Me.TitleColor
       Case Color.Red
-        ValsaTra.SyriZa.QuaneMex(ValsaTra.SyriZa.GradientError, New RectangleF(0, 0, Me.Width, 70), e.Graphics, 0, 90)
+        ValsaTra.SyriZa.TTGradientFill(ValsaTra.SyriZa.GradientError, New RectangleF(0, 0, Me.Width, 70), e.Graphics, 0, 90)
       Case Color.Yellow
-        ValsaTra.SyriZa.QuaneMex(ValsaTra.SyriZa.GradientWarning, New RectangleF(0, 0, Me.Width, 70), e.Graphics, 0, 90)
+        ValsaTra.SyriZa.TTGradientFill(ValsaTra.SyriZa.GradientWarning, New RectangleF(0, 0, Me.Width, 70), e.Graphics, 0, 90)
       Case Color.Green
-        ValsaTra.SyriZa.QuaneMex(ValsaTra.SyriZa.GradientHelp, New RectangleF(0, 0, Me.Width, 70), e.Graphics, 0, 90)
+        ValsaTra.SyriZa.TTGradientFill(ValsaTra.SyriZa.GradientHelp, New RectangleF(0, 0, Me.Width, 70), e.Graphics, 0, 90)
       Case Else
-        ValsaTra.SyriZa.QuaneMex(ValsaTra.SyriZa.GradientTitle, New RectangleF(0, 0, Me.Width, 70), e.Graphics, 0, 90)
+        ValsaTra.SyriZa.TTGradientFill(ValsaTra.SyriZa.GradientTitle, New RectangleF(0, 0, Me.Width, 70), e.Graphics, 0, 90)
     End Select
   End Sub
 

@@ -24,6 +24,23 @@ Namespace ValsaTra
     Private ListOfTypeFile As List(Of Note.enFileType)
 #End Region
 
+    ''' <summary>
+    ''' Sets what the page reads before it is shown: the pop-up size (the designer's) and the full
+    ''' screen size, the title's font and top-centre alignment, and the handlers of the page.
+    ''' </summary>
+    Friend Sub New()
+      InitializeComponent()
+      SIZE_POP_UP = Me.Size
+      SIZE_FULL_SCREEN = Screen.PrimaryScreen.Bounds.Size
+      TitleVar = String.Empty
+      TitleFontVar = New System.Drawing.Font("Arial", 30, System.Drawing.FontStyle.Bold)
+      TitleAlignetVar = New System.Drawing.StringFormat With {.Alignment = System.Drawing.StringAlignment.Center, .LineAlignment = System.Drawing.StringAlignment.Near}
+      AddHandler Me.HandleCreated, AddressOf TTNote_HandleCreated
+      AddHandler Me.KeyDown, AddressOf TTNote_KeyDown
+      AddHandler Me.KeyUp, AddressOf TTNote_KeyUp
+      AddHandler Me.Paint, AddressOf TTNote_Paint
+    End Sub
+
 #Region "Proprietà "
 
     Friend Property TypeForm() As Note.enTypeForm
@@ -50,6 +67,7 @@ Namespace ValsaTra
         rpmNote = MyTranslator.TranslateMessage("0506")
         esitoNote = MyTranslator.TranslateMessage("0507")
         autoElettr = MyTranslator.TranslateMessage("0508")
+        TitleVar = MyTranslator.TranslateMessage("0504")
         Dim PredefValues As New System.Collections.Specialized.StringCollection()
         PredefValues.Add(ambNote)
         PredefValues.Add(rpmNote)
