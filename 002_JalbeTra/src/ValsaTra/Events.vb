@@ -6,3 +6,14 @@ Namespace ValsaTra
     Public Delegate Sub SelectedTabPageChangeEventHandler(ByVal sender As Object, ByVal e As TabPageChangeEventArgs)
 
 End Namespace
+
+Namespace ValsaTra
+
+    ''' <summary>
+    ''' Arguments of a tab-page change. Nothing raises that event yet, so it carries no data.
+    ''' </summary>
+    Public Class TabPageChangeEventArgs
+        Inherits EventArgs
+    End Class
+
+End Namespace

@@ -174,15 +174,15 @@ Public Class TTDeviceConfig
     ''' Setting the combos runs their SelectedIndexChanged handlers.
     ''' </summary>
     Public Sub GenProperty_PropertyChanged(ByVal PropertyChanged As Integer) Handles GenProperty.PropertyChanged
-        If PropertyChanged = PropertyType.DemoChecked Then
+        If PropertyChanged = PropertyType.GENERAL_DEMOCHECKED Then
             RdBtnDemo.Checked = General_DemoChecked
             RdBtnWork.Checked = Not RdBtnDemo.Checked
-        ElseIf PropertyChanged = PropertyType.Procedure Then
+        ElseIf PropertyChanged = PropertyType.GENERAL_PROCEDURE Then
             If CmbProcedure.Items.IndexOf(General_Procedure) <> -1 Then
                 CmbProcedure.SelectedIndex = CmbProcedure.Items.IndexOf(General_Procedure)
             End If
 
-        ElseIf PropertyChanged = PropertyType.Language Then
+        ElseIf PropertyChanged = PropertyType.GENERAL_LANGUAGE Then
             If CmbLanguage.Items.IndexOf(General_Language) <> -1 Then
                 CmbLanguage.SelectedIndex = CmbLanguage.Items.IndexOf(General_Language)
             End If
