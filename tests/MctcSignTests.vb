@@ -5,7 +5,7 @@ Imports JalbeTra.CyreZo
 ''' <summary>LorvoTor's MCTC signature: with an external key pair, and with the dongle alone.</summary>
 Public Class MctcSignTests
     ''' <summary>LorvoTor builds its key holder once per process; each case starts afresh.</summary>
-    Private Shared Function FreshSigner(external As Boolean, Optional keys As RSACryptoServiceProvider = Nothing) As LorvoTor
+    Friend Shared Function FreshSigner(external As Boolean, Optional keys As RSACryptoServiceProvider = Nothing) As LorvoTor
         GetType(LorvoTor).GetField("MYRsa", BindingFlags.Static Or BindingFlags.NonPublic).SetValue(Nothing, Nothing)
         LorvoTor.UseExternalKeyFile = external
         If keys IsNot Nothing Then

@@ -252,9 +252,10 @@ Namespace CyreZo
         Dim EntrList As StringCollection
         Dim k As String
 
-        ' Only an exact, case-sensitive ".acc" gives TTResult1File. Every other extension gives
-        ' TTResult2File.
-        If (System.IO.Path.GetExtension(DestFullPath) = ACC) Then
+        ' Only ".acc", in any case, gives TTResult1File. Every other extension gives
+        ' TTResult2File. The check files are named in lower case.
+        Dim DestExtension As String = System.IO.Path.GetExtension(DestFullPath).ToLower()
+        If (DestExtension = ACC) Then
             ResultFile = New TTResult1File(DestFullPath)
         Else
             ResultFile = New TTResult2File(DestFullPath)
@@ -268,7 +269,7 @@ Namespace CyreZo
 
         ' Example: check file "chk\*.pre", destination ".acc", motorbike gives "chk\m.acc". Other
         ' vehicle types keep the "*".
-        Dim CheckFileDir As String = System.IO.Path.ChangeExtension(Me.FullPath_CheckFile, System.IO.Path.GetExtension(DestFullPath))
+        Dim CheckFileDir As String = System.IO.Path.ChangeExtension(Me.FullPath_CheckFile, DestExtension)
         If (Me.VehicleType = TTVehicle.enVehicleType.LIGHT_VEHICLE) Then
             CheckFileDir = CheckFileDir.Replace("*", "a")
         ElseIf (Me.VehicleType = TTVehicle.enVehicleType.MOTORBIKE) Then

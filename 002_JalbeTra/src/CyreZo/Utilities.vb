@@ -621,31 +621,44 @@ Namespace CyreZo
 
         ''' <summary>
         ''' Returns the errors and warnings of a .pre or .pr2 file. An empty list, never Nothing,
-        ''' means no problems. Any other extension also gives an empty list, because the extension
-        ''' match is exact. MctcFileName is used only for .pr2.
+        ''' means no problems. Any other extension also gives an empty list; the extension match
+        ''' ignores case. MctcFileName is used only for .pr2.
         ''' </summary>
         Public Function IsFilePrePr2Ok(ByVal FileName As String, ByVal CheckFileDir As String, Optional ByVal MctcFileName As String = Nothing) As TTListErrors
             'Swith the extension
             'Read the file with the check specific of PR1 or PR2
-            If Path.GetExtension(FileName) = PRE Then
+            If String.Equals(Path.GetExtension(FileName), PRE, StringComparison.OrdinalIgnoreCase) Then
                 Dim MyPreFile As New TTPr1File(FileName, CheckFileDir)
                 MyPreFile.ReadFromFile()
                 If MyPreFile.ContainsErrorsOrWarnings Then
+                    Dim Errors As TTListErrors = CopyOfErrors(MyPreFile.ErrorsList)
                     MyPreFile.CloseFile()
-                    Return MyPreFile.ErrorsList
+                    Return Errors
                 End If
                 MyPreFile.CloseFile()
             End If
-            If Path.GetExtension(FileName) = PR2 Then
+            If String.Equals(Path.GetExtension(FileName), PR2, StringComparison.OrdinalIgnoreCase) Then
                 Dim MyPre2File As New TTPr2File(FileName, CheckFileDir, MctcFileName)
                 MyPre2File.ReadFromFile()
                 If MyPre2File.ContainsErrorsOrWarnings Then
+                    Dim Errors As TTListErrors = CopyOfErrors(MyPre2File.ErrorsList)
                     MyPre2File.CloseFile()
-                    Return MyPre2File.ErrorsList
+                    Return Errors
                 End If
                 MyPre2File.CloseFile()
             End If
             Return New TTListErrors
+        End Function
+
+        ''' <summary>
+        ''' A copy of a file's errors: CloseFile empties the file's own list.
+        ''' </summary>
+        Private Function CopyOfErrors(ByVal Errors As TTListErrors) As TTListErrors
+            Dim Copy As New TTListErrors
+            For Each ErrorObject As TTErrorClass In Errors
+                Copy.Add(ErrorObject)
+            Next
+            Return Copy
         End Function
 
         ''' <summary>
@@ -655,21 +668,23 @@ Namespace CyreZo
         Public Function IsFileAccAc2Ok(ByVal FileName As String, ByVal CheckFileDir As String, Optional ByVal MctcFileName As String = "") As TTListErrors
             'Swith the extension
             'Read the file with the check specific of AC1 or AC2
-            If Path.GetExtension(FileName) = ACC Then
+            If String.Equals(Path.GetExtension(FileName), ACC, StringComparison.OrdinalIgnoreCase) Then
                 Dim MyAc1File As New TTAc1File(FileName, CheckFileDir)
                 MyAc1File.ReadFromFile()
                 If MyAc1File.ContainsErrorsOrWarnings Then
+                    Dim Errors As TTListErrors = CopyOfErrors(MyAc1File.ErrorsList)
                     MyAc1File.CloseFile()
-                    Return MyAc1File.ErrorsList
+                    Return Errors
                 End If
                 MyAc1File.CloseFile()
             End If
-            If Path.GetExtension(FileName) = AC2 Then
+            If String.Equals(Path.GetExtension(FileName), AC2, StringComparison.OrdinalIgnoreCase) Then
                 Dim MyAc2File As New TTAc2File(FileName, CheckFileDir, MctcFileName)
                 MyAc2File.ReadFromFile()
                 If MyAc2File.ContainsErrorsOrWarnings Then
+                    Dim Errors As TTListErrors = CopyOfErrors(MyAc2File.ErrorsList)
                     MyAc2File.CloseFile()
-                    Return MyAc2File.ErrorsList
+                    Return Errors
                 End If
                 MyAc2File.CloseFile()
             End If
