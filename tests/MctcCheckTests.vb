@@ -123,6 +123,9 @@ Public Class MctcCheckTests
         Dim back As New TTAc2File(ac2, w.CheckDir, "1", w.MctcIni)
         back.ReadFromFile()
         Assert.Empty(MctcFiles.Codes(back))
+        back.WriteToFile()
+        Assert.Empty(MctcFiles.Codes(back))
+        Assert.Matches("Esito=P\r\nChecksum=[A-Za-z0-9=+/]{172}[0-9]{5}[0-9]{8}1.+\r\n$", File.ReadAllText(ac2))
     End Sub
 
     <Fact>
