@@ -92,7 +92,7 @@ Public Class MctcCheckTests
     <Fact>
     Public Sub L14c_PartialTextIsCheckedAgainstItsSection()
         Dim rules As String = Path.Combine(w.CheckDir, "Check_a.ac2")
-        Dim section As String = "[DatiLibrettoVeicolo]|Targa=AB123CD|TipoVeicolo=LEGGERO|DescrizioneVeicolo=AUTOVETTURA|Colore=BLU|Anno=2001|".Replace("|", vbCrLf)
+        Dim section As String = "[DatiLibrettoVeicolo]|Targa=AB123CD|TipoVeicolo=LEGGERO|DescrizioneVeicolo=AUTOVETTURA|Colore=BLU|Anno=2001|Alimentazione_1=METANO|Alimentazione_2=BENZINA|".Replace("|", vbCrLf)
         Dim good As New TTPartialMCTCFile(section, rules, w.MctcIni, w.Root)
         good.ReadAndCheck()
         Assert.Empty(MctcFiles.Codes(good))
@@ -111,7 +111,7 @@ Public Class MctcCheckTests
         Dim text As String = File.ReadAllText(acc)
         Assert.Contains("Targa=AB123CD" & vbCrLf, text)
         Assert.Contains("DataAccettazione=" & MctcFiles.Today & vbCrLf, text)
-        Assert.Contains("[Vis_IdentificazioneVeicolo]" & vbCrLf & "OraInizioControlli=093000" & vbCrLf & "Operatore=BIANCHI" & vbCrLf & "[EsitoComplessivo]" & vbCrLf & "Esito=" & vbCrLf, text)
+        Assert.Contains("[Vis_IdentificazioneVeicolo]" & vbCrLf & "OraInizioControlli=093000" & vbCrLf & "Operatore=BIANCHI" & vbCrLf & "[Vis_Freni]" & vbCrLf & "Freno=" & vbCrLf & "[EsitoComplessivo]" & vbCrLf & "Esito=" & vbCrLf, text)
         Assert.DoesNotContain("Checksum", text)
 
         Dim pr2 As New TTPr2File(w.Write(".pr2"), w.CheckDir, "1", w.MctcIni)

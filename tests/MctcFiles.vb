@@ -13,10 +13,10 @@ Public Class MctcFiles
     Public Shared ReadOnly Today As String = Date.Now.ToString("ddMMyyyy")
 
     Private Const BookingRules As String = "[Prenotazione]|Linea=1,N,0,2,0|DataPrenotazione=1,D,0,8,0|DataAccettazione=0,D,0,8,0|" &
-        "[DatiLibrettoVeicolo]|Targa=1,F,0,10,0|TipoVeicolo=1,F,0,20,0|DescrizioneVeicolo=1,F,0,20,0|Colore=0,P,0,10,0|Anno=0,A,0,4,0|Note=0,F,0,30,0|" &
+        "[DatiLibrettoVeicolo]|Targa=1,F,0,10,0|TipoVeicolo=1,F,0,20,0|DescrizioneVeicolo=1,F,0,20,0|Colore=0,P,0,10,0|Anno=0,A,0,4,0|Note=0,F,0,30,0|Alimentazione_1=0,F,0,40,0|Alimentazione_2=0,F,0,40,0|" &
         "[OptionalEntry]|1=DatiLibrettoVeicolo-Note|[PredefinedValues]|DescrizioneVeicolo=AUTOVETTURA|TipoVeicolo=AUTOVETTURA|Colore=ROSSO-BLU|" &
         "[SpecialChecks]|1=Prenotazione-DataPrenotazione-TODAY|"
-    Private Const ResultRules As String = "[Vis_IdentificazioneVeicolo]|OraInizioControlli=1,H,0,6,0|Operatore=1,F,0,20,0|[EsitoComplessivo]|Esito=0,F,0,1,0|"
+    Private Const ResultRules As String = "[Vis_IdentificazioneVeicolo]|OraInizioControlli=1,H,0,6,0|Operatore=1,F,0,20,0|[Vis_Freni]|Freno=0,F,0,2,0|[EsitoComplessivo]|Esito=0,F,0,1,0|"
 
     Public Sub New()
         Directory.CreateDirectory(CheckDir)
@@ -40,8 +40,8 @@ Public Class MctcFiles
     Public Shared Function Text(extension As String, ParamArray changes() As String) As String
         Dim type As String = If(extension.EndsWith("2"), "LEGGERO", "AUTOVETTURA")
         Dim lines As New List(Of String) From {"[Prenotazione]", "Linea=1", "DataPrenotazione=" & Today, "DataAccettazione=",
-            "[DatiLibrettoVeicolo]", "Targa=AB123CD", "TipoVeicolo=" & type, "DescrizioneVeicolo=AUTOVETTURA", "Colore=BLU", "Anno=2001"}
-        If extension.ToUpper().StartsWith(".AC") Then lines.AddRange({"[Vis_IdentificazioneVeicolo]", "OraInizioControlli=101500", "Operatore=ROSSI", "[EsitoComplessivo]", "Esito=P"})
+            "[DatiLibrettoVeicolo]", "Targa=AB123CD", "TipoVeicolo=" & type, "DescrizioneVeicolo=AUTOVETTURA", "Colore=BLU", "Anno=2001", "Alimentazione_1=METANO", "Alimentazione_2=BENZINA"}
+        If extension.ToUpper().StartsWith(".AC") Then lines.AddRange({"[Vis_IdentificazioneVeicolo]", "OraInizioControlli=101500", "Operatore=ROSSI", "[Vis_Freni]", "Freno=R", "[EsitoComplessivo]", "Esito=P"})
         For Each change As String In changes
             Dim name As String = change.TrimStart("-"c).Split("="c)(0)
             Dim at As Integer = lines.FindIndex(Function(l) l.StartsWith(name & "="))

@@ -560,9 +560,9 @@ Namespace CyreZo
                     ' Failing that, the third character of the name is replaced by "9", e.g.
                     ' "AB123.pr2" becomes "AB923.pre". Mctc1AliasExists becomes True only if one
                     ' of these files exists now, and all twin handling depends on it.
-                    If File.Exists(Path.ChangeExtension(FileName, PRE)) Then
+                    If File.Exists(TwinName(FileName, PRE)) Then
                         Mctc1AliasExists = True
-                        TTPreAlias = New TTPr1File(Path.ChangeExtension(FileName, PRE), CheckFileDirAcc, NumberLane)
+                        TTPreAlias = New TTPr1File(TwinName(FileName, PRE), CheckFileDirAcc, NumberLane)
                     Else
 
                         ' The file name must have at least 3 characters, otherwise Substring
@@ -572,9 +572,9 @@ Namespace CyreZo
 
                         AlternateFileName = Path.Combine(Path.GetDirectoryName(FileName), AlternateFileName)
 
-                        If File.Exists(Path.ChangeExtension(AlternateFileName, PRE)) Then
+                        If File.Exists(TwinName(AlternateFileName, PRE)) Then
                             Mctc1AliasExists = True
-                            TTPreAlias = New TTPr1File(Path.ChangeExtension(AlternateFileName, PRE), CheckFileDirAcc, NumberLane)
+                            TTPreAlias = New TTPr1File(TwinName(AlternateFileName, PRE), CheckFileDirAcc, NumberLane)
                         End If
                     End If
                 Case enMCTCType.ACC_MCTC_1
@@ -582,9 +582,9 @@ Namespace CyreZo
                 Case enMCTCType.ACC_MCTC_2
                     TTAcc2 = New TTAc2File(FileName, CheckFileDirAc2, NumberLane, MctcIniFileName)
 
-                    If File.Exists(Path.ChangeExtension(FileName, ACC)) Then
+                    If File.Exists(TwinName(FileName, ACC)) Then
                         Mctc1AliasExists = True
-                        TTAccAlias = New TTAc1File(Path.ChangeExtension(FileName, ACC), CheckFileDirAcc, NumberLane)
+                        TTAccAlias = New TTAc1File(TwinName(FileName, ACC), CheckFileDirAcc, NumberLane)
                     Else
 
                         Dim AlternateFileName As String = _
@@ -592,9 +592,9 @@ Namespace CyreZo
 
                         AlternateFileName = Path.Combine(Path.GetDirectoryName(FileName), AlternateFileName)
 
-                        If File.Exists(Path.ChangeExtension(AlternateFileName, ACC)) Then
+                        If File.Exists(TwinName(AlternateFileName, ACC)) Then
                             Mctc1AliasExists = True
-                            TTAccAlias = New TTAc1File(Path.ChangeExtension(AlternateFileName, ACC), CheckFileDirAcc, NumberLane)
+                            TTAccAlias = New TTAc1File(TwinName(AlternateFileName, ACC), CheckFileDirAcc, NumberLane)
                         End If
 
                     End If
@@ -622,9 +622,9 @@ Namespace CyreZo
                 Case enMCTCType.PRE_MCTC_2
                     TTPre2 = New TTPr2File(FileName, CheckFileDirAc2, MctcIniFileName)
 
-                    If File.Exists(Path.ChangeExtension(FileName, PRE)) Then
+                    If File.Exists(TwinName(FileName, PRE)) Then
                         Mctc1AliasExists = True
-                        TTPreAlias = New TTPr1File(Path.ChangeExtension(FileName, PRE), CheckFileDirAcc)
+                        TTPreAlias = New TTPr1File(TwinName(FileName, PRE), CheckFileDirAcc)
                     Else
 
                         Dim AlternateFileName As String = _
@@ -632,9 +632,9 @@ Path.GetFileName(FileName).Substring(0, 2) & "9" & Path.GetFileName(FileName).Su
 
                         AlternateFileName = Path.Combine(Path.GetDirectoryName(FileName), AlternateFileName)
 
-                        If File.Exists(Path.ChangeExtension(AlternateFileName, PRE)) Then
+                        If File.Exists(TwinName(AlternateFileName, PRE)) Then
                             Mctc1AliasExists = True
-                            TTPreAlias = New TTPr1File(Path.ChangeExtension(AlternateFileName, PRE), CheckFileDirAcc)
+                            TTPreAlias = New TTPr1File(TwinName(AlternateFileName, PRE), CheckFileDirAcc)
                         End If
                     End If
                 Case enMCTCType.ACC_MCTC_1
@@ -643,9 +643,9 @@ Path.GetFileName(FileName).Substring(0, 2) & "9" & Path.GetFileName(FileName).Su
                 Case enMCTCType.ACC_MCTC_2
                     TTAcc2 = New TTAc2File(FileName, CheckFileDirAc2, MctcIniFileName)
 
-                    If File.Exists(Path.ChangeExtension(FileName, ACC)) Then
+                    If File.Exists(TwinName(FileName, ACC)) Then
                         Mctc1AliasExists = True
-                        TTAccAlias = New TTAc1File(Path.ChangeExtension(FileName, ACC), CheckFileDirAcc)
+                        TTAccAlias = New TTAc1File(TwinName(FileName, ACC), CheckFileDirAcc)
                     Else
 
                         Dim AlternateFileName As String = _
@@ -653,9 +653,9 @@ Path.GetFileName(FileName).Substring(0, 2) & "9" & Path.GetFileName(FileName).Su
 
                         AlternateFileName = Path.Combine(Path.GetDirectoryName(FileName), AlternateFileName)
 
-                        If File.Exists(Path.ChangeExtension(AlternateFileName, ACC)) Then
+                        If File.Exists(TwinName(AlternateFileName, ACC)) Then
                             Mctc1AliasExists = True
-                            TTAccAlias = New TTAc1File(Path.ChangeExtension(AlternateFileName, ACC), CheckFileDirAcc)
+                            TTAccAlias = New TTAc1File(TwinName(AlternateFileName, ACC), CheckFileDirAcc)
                         End If
 
                     End If
@@ -671,6 +671,15 @@ Path.GetFileName(FileName).Substring(0, 2) & "9" & Path.GetFileName(FileName).Su
         ''' </summary>
         ''' <param name="FileName"></param>
         ''' <remarks></remarks>
+        ''' <summary>
+        ''' The twin's name with this extension: the lower-case one this code writes when it
+        ''' exists, else the upper-case one a workshop hands in.
+        ''' </summary>
+        Friend Shared Function TwinName(ByVal FileName As String, ByVal Extension As String) As String
+            If File.Exists(Path.ChangeExtension(FileName, Extension.ToLower())) Then Return Path.ChangeExtension(FileName, Extension.ToLower())
+            Return Path.ChangeExtension(FileName, Extension.ToUpper())
+        End Function
+
         Private Sub SelectRigthFileType(ByVal FileName As String)
             ' The extension is compared case-insensitively. Any other extension leaves the type
             ' NONE, so no file object is created and members fall through to their defaults (empty

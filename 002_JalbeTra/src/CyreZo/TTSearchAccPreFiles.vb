@@ -229,11 +229,10 @@ Namespace CyreZo
                 If ExtensionFile.Length = 0 Then
                     FilesArray = System.IO.Directory.GetFiles(PathValue)
                 Else   'Ricerca i file con l'estensione impostata
-                    ' With a three-character extension this pattern also matches longer extensions
-                    ' that start the same way. That is one reason GetVehiclesData checks the
-                    ' extension again.
-                    FilesArray = Directory.GetFiles _
-                    (PathValue, "*" & ExtensionFile)
+                    ' Like the Windows pattern "*.ACC", this takes the extensions that start with
+                    ' ExtensionFile in any case, so longer extensions that start the same way come
+                    ' too. That is one reason GetVehiclesData checks the extension again.
+                    FilesArray = Directory.GetFiles(PathValue).Where(Function(f) Path.GetExtension(f).StartsWith(ExtensionFile, StringComparison.OrdinalIgnoreCase)).ToArray()
                 End If
             Catch ex As SystemException
                 ErrorObject.ErrorCode = TTErrorClass.enErrorCode.ERR_FILE_NAME

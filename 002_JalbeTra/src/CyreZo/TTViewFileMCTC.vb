@@ -81,17 +81,17 @@ Namespace CyreZo
                     CType(FileMCTC, TTAc2File).ReadFromFile()
                     Dim AccFile As String
                     'TEST se file ACC esiste
-                    If Not File.Exists(System.IO.Path.ChangeExtension(FileName, ACC)) Then
+                    If Not File.Exists(TTCommonAccPre.TwinName(FileName, ACC)) Then
                         AccFile = IO.Path.GetFileName(FileName).Substring(0, 2) & "9" & IO.Path.GetFileName(FileName).Substring(3)
                         AccFile = Path.Combine(IO.Path.GetDirectoryName(FileName), AccFile)
-                        If File.Exists(System.IO.Path.ChangeExtension(AccFile, ACC)) Then
+                        If File.Exists(TTCommonAccPre.TwinName(AccFile, ACC)) Then
                             AliasExists = True
-                            AliasAccFileMCTC = New TTAc1File(System.IO.Path.ChangeExtension(AccFile, ACC), CheckFileDir)
+                            AliasAccFileMCTC = New TTAc1File(TTCommonAccPre.TwinName(AccFile, ACC), CheckFileDir)
                             CType(AliasAccFileMCTC, TTAc1File).ReadFromFile()
                         End If
                     Else
                         AliasExists = True
-                        AliasAccFileMCTC = New TTAc1File(System.IO.Path.ChangeExtension(FileName, ACC), CheckFileDir)
+                        AliasAccFileMCTC = New TTAc1File(TTCommonAccPre.TwinName(FileName, ACC), CheckFileDir)
                         CType(AliasAccFileMCTC, TTAc1File).ReadFromFile()
                     End If
                     MctcType = TTResultFile.enResultMCTCType.RESULT_MCTC_2
@@ -408,7 +408,7 @@ Namespace CyreZo
             Dim PredefinedValues As String
             Select Case AllDataEntry.TypeValue
                 Case "P"c  'Predefiniti
-                    PredefinedValues = CheckFileObject.Item(PREDEFINEDVALUES, EntryName)
+                    PredefinedValues = CheckFileObject.Item(TTViewFileMCTC.PREDEFINEDVALUES, EntryName)
                     ch(0) = "-"c
                     ' RemoveEmptyEntries drops empty pieces, so "A--B-" yields only A and B.
                     StdMCTC = PredefinedValues.Split(ch, StringSplitOptions.RemoveEmptyEntries)

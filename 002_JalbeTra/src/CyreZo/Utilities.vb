@@ -300,6 +300,8 @@ Namespace CyreZo
         ''' nothing was found.
         ''' </summary>
         Friend Function SelectRightCheckFile(ByVal CheckFileDir As String, ByVal ExtensionFile As String) As String
+            ' Check files are named in lower case, like the extensions above.
+            ExtensionFile = ExtensionFile.ToLower()
             If Not Directory.Exists(CheckFileDir) Then
                 Return String.Empty
             End If
@@ -369,6 +371,7 @@ Namespace CyreZo
         ''' type or no match gives an empty string.
         ''' </summary>
         Friend Function SelectRightCheckFile(ByVal CheckFileDir As String, ByVal ExtensionFile As String, ByVal TypeMCTCFile As TTResultFile.enResultMCTCType, ByVal TipoVeicolo As TTVehicle.enVehicleType) As String
+            ExtensionFile = ExtensionFile.ToLower()
             If TypeMCTCFile = TTResultFile.enResultMCTCType.NONE Then
                 Return String.Empty
             End If
