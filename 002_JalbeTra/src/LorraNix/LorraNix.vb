@@ -287,8 +287,6 @@ Namespace LorraNix
             End If
             CommObject.WriteTimeout = WriteTimeoutVar
             Try
-                ' The DataReceived event fires after every single byte.
-                CommObject.ReceivedBytesThreshold = 1
                 CommObject.Open()
             Catch Exc As InvalidOperationException
                 CommunicationErrorVar = enCommunicationError.ERROR_OPEN_PORT

@@ -423,7 +423,7 @@ Namespace LorraNix
                         VerifyFormatValue(ReceivedDataVar.Item(Cont), _
                                       CheckList(RSE)(IndexCheckList).CheckValues(Cont))
                     ElseIf CheckList(RSE)(IndexCheckList).CheckValues(Cont).CheckType = RsValues.enCheckType.SECTION Then
-                        Dim SectionStruct As SectionStruct = CheckList(RSE)(IndexCheckList).CheckValues(Cont).Item(NameSectionInTest)
+                        Dim SectionStruct As SectionStruct = CheckList(RSE)(IndexCheckList).CheckValues(Cont).SectionCheck(NameSectionInTest)
 
                         If SectionStruct.Section.Length = 0 Then
                             Return False
@@ -529,7 +529,7 @@ Namespace LorraNix
                     End If
                     Chiave &= ListOfRsDeviceVar.Item(DeviceInUse).RC4Key
                     ReceivedDataVar(1) = Rc4Object.Decrypt(Chiave, ReceivedDataVar(1))
-                    Dim SectionStruct As SectionStruct = CheckList(RSE)(IndexCheckList).CheckValues(1).Item(NameSectionInTest)
+                    Dim SectionStruct As SectionStruct = CheckList(RSE)(IndexCheckList).CheckValues(1).SectionCheck(NameSectionInTest)
                     If SectionStruct.Section.Length = 0 Then
                         Return False
                     End If

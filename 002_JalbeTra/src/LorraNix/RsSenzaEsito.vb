@@ -300,7 +300,7 @@ Public Class RsSenzaEsito
             FileForCheck.ReadFromFile()
             If FileForCheck.ContainsErrorsOrWarnings = True Then
                 'Setta come errore il fatto che manca il file di check
-                Error_WrongDataToStringVar = CType(FileForCheck.ErrorsList.Item(0).ErrorCode, CyreZo.TTConfigurationFile.eError).ToString()
+                Error_WrongDataToStringVar = CType(FileForCheck.ErrorsList.Item(0).ErrorCode, CyreZo.TTErrorClass.enErrorCode).ToString()
                 ErrorVar = enError.ERROR_FILE_CHECK
                 Dim Err As New RsErrorObject
                 'setta l'eccezione sul tipo di errore 
@@ -520,12 +520,12 @@ Public Class RsSenzaEsito
                 Dim RsDeviceCommandString As New System.Text.StringBuilder()
 
                 RsDeviceCommandString.Append(Convert.ToChar(2))
-                RsDeviceCommandString.Append(ListOfRsDeviceVar.Item(index).Type)
+                RsDeviceCommandString.Append(ListOfRsDeviceVar(index).Type)
                 RsDeviceCommandString.Append(ETB)
-                RsDeviceCommandString.Append(ListOfRsDeviceVar.Item(index).Address)
+                RsDeviceCommandString.Append(ListOfRsDeviceVar(index).Address)
                 RsDeviceCommandString.Append(ETB)
 
-                ListOfRsDeviceVar.Item(index).GenericCommand = RsDeviceCommandString.ToString()
+                ListOfRsDeviceVar(index).GenericCommand = RsDeviceCommandString.ToString()
 
             Next
             FileForCheck.CloseFile()
