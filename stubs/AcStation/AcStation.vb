@@ -109,9 +109,10 @@ Public Class Station
                     start += dataHead.Length
                     Dim length As Integer = CInt(fields(7))
                     If pending.Count < start + length Then Continue While
+                    ' Logged first: a caller that sees OrderList also finds the message.
+                    Got(text.Substring(0, start) & "<" & length & " bytes>")
                     OrderList = Encoding.ASCII.GetString(pending.ToArray(), start, length)
                     File.WriteAllText(Path.Combine(Folder, fields(6).Split("\"c).Last()), OrderList)
-                    Got(text.Substring(0, start) & "<" & length & " bytes>")
                     pending.RemoveRange(0, start + length)
                     Send(StationType & "#W#ASALIST#OK")
                 Else

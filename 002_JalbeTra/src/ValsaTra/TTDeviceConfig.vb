@@ -724,6 +724,9 @@ Public Class TTDeviceConfig
         ' portsTwoDigits {0,0,12}, listed as COM1, COM3, COM12 rather than the string order COM1,
         ' COM12, COM3.
         For Each port As String In My.Computer.Ports.SerialPortNames
+            ' Linux names the ports /dev/ttyS0, /dev/ttyS1...: they are listed as COM1, COM2..., as
+            ' Wine does, so the INI keeps the same numbers.
+            If port.StartsWith("/dev/ttyS") Then port = "COM" & (Convert.ToInt32(port.Substring(9)) + 1).ToString()
             If port.IndexOf("COM") <> -1 Then
                 ' Convert.ToInt32 throws FormatException if what follows "COM" is not a number.
                 port = port.Replace("COM", "")
@@ -860,12 +863,20 @@ Public Class TTDeviceConfig
         End If
 
     End Sub
+    ''' <summary>
+    ''' The CFG folder beside the TXT folder. On Windows the path is upper-cased and every "\TXT"
+    ''' becomes "\CFG"; with "/" paths the last folder is replaced by CFG.
+    ''' </summary>
+    Private Function CfgDirectory() As String
+        If IO.Path.DirectorySeparatorChar = "\"c Then Return FullPath_TxtDirectory_Var.ToUpper().Replace("\TXT", "\CFG")
+        Return IO.Path.Combine(IO.Path.GetDirectoryName(FullPath_TxtDirectory_Var.TrimEnd("/"c)), "CFG")
+    End Function
     Private Function GetApplicationIniFile() As TTSafeConfigurationFile
         Dim File As TTSafeConfigurationFile
         ' The INI sits in the CFG sibling of the TXT folder, and the .mdl model sits in TXT. The
         ' path is upper-cased because Replace is case-sensitive; for example, "C:\App\Txt" gives
         ' "C:\APP\CFG\<name>.ini". Every "\TXT" in the path is replaced.
-        Dim FullPathName_AppINI As String = System.IO.Path.Combine(FullPath_TxtDirectory_Var.ToUpper().Replace("\TXT", "\CFG"), ApplicationName_WithoutExt_Var & ".ini")
+        Dim FullPathName_AppINI As String = System.IO.Path.Combine(CfgDirectory(), ApplicationName_WithoutExt_Var & ".ini")
         Dim FullPathName_AppMDL As String = System.IO.Path.Combine(FullPath_TxtDirectory_Var, ApplicationName_WithoutExt_Var & ".mdl")
         ' RecreateCfgFile deletes the INI so that it is rebuilt from the .mdl below.
         If RecreateCfgFile_Var Then
@@ -878,8 +889,8 @@ Public Class TTDeviceConfig
                 Me.SetTextByError(ErrorCodeTTDevice.ERR2, Nothing)
                 Return Nothing
             End If
-            If System.IO.Directory.Exists(FullPath_TxtDirectory_Var.ToUpper().Replace("\TXT", "\CFG")) = False Then
-                System.IO.Directory.CreateDirectory(FullPath_TxtDirectory_Var.ToUpper().Replace("\TXT", "\CFG"))
+            If System.IO.Directory.Exists(CfgDirectory()) = False Then
+                System.IO.Directory.CreateDirectory(CfgDirectory())
             End If
             'Crea f_app.ini da f_app.mdl
             File = New TTSafeConfigurationFile(FullPathName_AppINI, FullPathName_AppMDL, True)
@@ -972,7 +983,7 @@ Public Class TTDeviceConfig
         Dim File As TTSafeConfigurationFile
 
         'Acquisisco F_APP.ini
-        Dim FullPathName_AppINI As String = System.IO.Path.Combine(FullPath_TxtDirectory_Var.ToUpper().Replace("\TXT", "\CFG"), ApplicationName_WithoutExt_Var & ".ini")
+        Dim FullPathName_AppINI As String = System.IO.Path.Combine(CfgDirectory(), ApplicationName_WithoutExt_Var & ".ini")
         Dim FileName_WithoutExt As String = System.IO.Path.GetFileNameWithoutExtension(FullPathName_AppINI)
         ' The procedure INI name is the application name plus the procedure acronym; for example,
         ' "GasAnalyzer" and "ITA" give "GasAnalyzerITA.ini" in CFG and "GasAnalyzerITA.mdl" in
@@ -984,7 +995,7 @@ Public Class TTDeviceConfig
         FileNameNoPath_AppXXXini = FileName_WithoutExt & ".ini"
         FileNameNoPath_AppXXXmdl = FileName_WithoutExt & ".mdl"
 
-        Dim FullPathName_AppXXXini As String = System.IO.Path.Combine(FullPath_TxtDirectory_Var.ToUpper().Replace("\TXT", "\CFG"), FileNameNoPath_AppXXXini)
+        Dim FullPathName_AppXXXini As String = System.IO.Path.Combine(CfgDirectory(), FileNameNoPath_AppXXXini)
         Dim FullPathName_AppXXXmdl As String = System.IO.Path.Combine(FullPath_TxtDirectory_Var, FileNameNoPath_AppXXXmdl)
 
 
@@ -996,8 +1007,8 @@ Public Class TTDeviceConfig
                 Me.SetTextByError(ErrorCodeTTDevice.ERR1, Nothing)
                 Return Nothing
             End If
-            If System.IO.Directory.Exists(FullPath_TxtDirectory_Var.ToUpper().Replace("\TXT", "\CFG")) = False Then
-                System.IO.Directory.CreateDirectory(FullPath_TxtDirectory_Var.ToUpper().Replace("\TXT", "\CFG"))
+            If System.IO.Directory.Exists(CfgDirectory()) = False Then
+                System.IO.Directory.CreateDirectory(CfgDirectory())
             End If
             File = New TTSafeConfigurationFile(FullPathName_AppXXXini, FullPathName_AppXXXmdl, String.Empty, DosCfgFile_Var)
         Else
@@ -1254,17 +1265,16 @@ Public Class TTDeviceConfig
         Do
 
             For i As Integer = 0 To cmb.Items.Count - 1
-                ' Compares with the system port names, ignoring case. The selection only takes
-                ' effect when that name is also an item of the combo.
-                If String.Equals(My.Computer.Ports.SerialPortNames.Item(i), ComSelect, StringComparison.OrdinalIgnoreCase) Then
+                ' Compares with the combo's port names, ignoring case.
+                If String.Equals(cmb.Items(i).ToString(), ComSelect, StringComparison.OrdinalIgnoreCase) Then
                     ' The Init index is stored before SelectedItem is set, so the
                     ' SelectedIndexChanged handler this triggers paints the combo black.
                     If cmb.Equals(CmbSerialPortDevice1) Then
-                        Init_SerialPort1_ind = cmb.Items.IndexOf(My.Computer.Ports.SerialPortNames.Item(i))
+                        Init_SerialPort1_ind = i
                     Else
-                        Init_SerialPort2_ind = cmb.Items.IndexOf(My.Computer.Ports.SerialPortNames.Item(i))
+                        Init_SerialPort2_ind = i
                     End If
-                    cmb.SelectedItem = My.Computer.Ports.SerialPortNames.Item(i)
+                    cmb.SelectedIndex = i
                 End If
             Next
             ' With no match the first port is selected and recorded as the initial one, so it is

@@ -18,7 +18,7 @@ Namespace ValsaTra
         ''' launching a program changes. Image.FromFile throws if the file is missing, so the
         ''' constructor fails.
         ''' </summary>
-        Dim ImageCheck As Image = Image.FromFile("IMG\ok.ico")
+        Dim ImageCheck As Image = Image.FromFile(IO.Path.Combine("IMG", "ok.ico"))
 
         ' The strings contained in the array is formatted "Item|Type|ID|ExepathIfAny"
         ' NOTE If you add here add also in the code below

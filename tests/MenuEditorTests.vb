@@ -1,0 +1,98 @@
+Imports System.Drawing
+Imports JalbeTra.CyreZo
+Imports JalbeTra.ObroLor
+Imports JalbeTra.ValsaTra
+
+''' <summary>JalbeTra's menu tiles, list editor, bench set-up and vehicle picker on a form.</summary>
+Public Class MenuEditorTests
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "menus-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(dir)
+    End Sub
+
+    ''' <summary>A shell script that adds its name to ran.txt.</summary>
+    Private Function Script(name As String) As String
+        Dim file As String = Path.Combine(dir, name & ".sh")
+        IO.File.WriteAllText(file, "#!/bin/sh" & vbLf & "echo " & name & " >> " & Path.Combine(dir, "ran.txt") & vbLf)
+        Process.Start("chmod", "+x " & file).WaitForExit()
+        Return file
+    End Function
+
+    ''' <summary>Writes a file of CRLF lines in the folder.</summary>
+    Private Function Lines(name As String, ParamArray text As String()) As String
+        Dim file As String = Path.Combine(dir, name)
+        IO.File.WriteAllText(file, String.Join(vbCrLf, text) & vbCrLf)
+        Return file
+    End Function
+
+    Private Function Ran() As String
+        Dim file As String = Path.Combine(dir, "ran.txt")
+        Return If(IO.File.Exists(file), IO.File.ReadAllText(file).Replace(vbLf, " ").Trim(), "")
+    End Function
+
+    ''' <summary>Shows the controls on a form and saves a screenshot of it when SHOTS names a folder.</summary>
+    Private Shared Function Stage(name As String, size As Size, ParamArray controls As Control()) As Form
+        Dim f As New Form With {.Text = name, .ClientSize = size, .StartPosition = FormStartPosition.Manual, .Location = New Point(0, 0)}
+        f.Controls.AddRange(controls)
+        f.Show()
+        Shot(f, name)
+        Return f
+    End Function
+
+    Private Shared Sub Shot(f As Form, name As String)
+        For i = 1 To 10
+            Application.DoEvents()
+            Threading.Thread.Sleep(30)
+        Next
+        If Environment.GetEnvironmentVariable("SHOTS") Is Nothing Then Exit Sub
+        Using bmp As New Bitmap(f.Width, f.Height), g As Graphics = Graphics.FromImage(bmp)
+            g.CopyFromScreen(f.Location, Point.Empty, f.Size)
+            bmp.Save(Path.Combine(Environment.GetEnvironmentVariable("SHOTS"), name & ".png"))
+        End Using
+    End Sub
+
+    ''' <summary>Clicks a menu item as the mouse does: the menu reports it, and the item runs.</summary>
+    Private Shared Sub Choose(menu As ToolStrip, index As Integer)
+        menu.GetType().GetMethod("OnItemClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(menu, {New ToolStripItemClickedEventArgs(menu.Items(index))})
+        menu.Items(index).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub L10_TilesStartTheirProgramOrOpenAMenuAndKeepTheChoice()
+        Dim ini As String = Lines("menu.ini", "[Single]", "Info=SPX|Single|Item1", "ImgPath=", "Item1=SPX|Only|" & Script("only"),
+            "[Tools]", "Info=SPX|Tools|", "ImgPath=", "Item1=SPX|First|" & Script("first"), "Item2=SPX|Second|" & Script("second"), "Item3=SPX_USE|Notes")
+        Dim cfg As New TTConfigurationFile(ini)
+        cfg.ReadFromFile()
+        Dim used As New List(Of String)
+        Dim onUse As TTButtonMenu.UserItemClickedEventHandler = Sub(id) used.Add(id)
+        AddHandler TTButtonMenu.UserItemClicked, onUse
+        Try
+            Run(Sub()
+                    Dim one As New TTButtonMenu("Single", cfg, New RenvoNia(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MsgJalbeTra.ENG")))
+                    Dim tools As New TTButtonMenu("Tools", cfg, Nothing)
+                    Dim f As Form = Stage("L10", New Size(1100, 560), one, tools)
+                    Assert.Equal(one.Top, tools.Top)
+                    Assert.Equal(one.Left + 205, tools.Left)
+                    Assert.Equal({"Single", "Tools"}, {one.Text, tools.Text})
+
+                    one.PerformClick()
+                    Assert.Equal("only", Ran())
+
+                    tools.PerformClick()
+                    Dim menu As ContextMenuStrip = tools.ContextMenuStrip
+                    Assert.True(menu.Visible)
+                    Assert.Equal({"First", "Second", "Notes"}, menu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray())
+                    Shot(f, "L10-menu")
+                    Choose(menu, 1)
+                    Assert.Equal("only second", Ran())
+                    Assert.Equal("SPX|Tools|Item2", cfg("Tools", "Info"))
+                    Choose(menu, 2)
+                    Assert.Equal({"Notes"}, used.ToArray())
+                    f.Close()
+                End Sub)
+        Finally
+            RemoveHandler TTButtonMenu.UserItemClicked, onUse
+        End Try
+    End Sub
+End Class
