@@ -95,4 +95,65 @@ Public Class MenuEditorTests
             RemoveHandler TTButtonMenu.UserItemClicked, onUse
         End Try
     End Sub
+
+    ''' <summary>Clicks the value column of a row, as the mouse does, and gives the combo it opens.</summary>
+    Private Shared Function EditRow(list As TTEditListView, entry As String) As ComboBox
+        Dim row As ListViewItem = list.Items.Cast(Of ListViewItem).First(Function(i) i.Text = entry)
+        Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        CType(GetType(TTEditListView).GetProperty("MyList", flags).GetValue(list, Nothing), ListView).Focus()
+        GetType(Control).GetMethod("OnMouseDown", flags).Invoke(list, {New MouseEventArgs(MouseButtons.Left, 1, list.Columns(0).Width + 20, row.Bounds.Y + 3, 0)})
+        Return CType(GetType(TTEditListView).GetProperty("ComboToShowColumn1", flags).GetValue(list, Nothing), ComboBox)
+    End Function
+
+    Private Shared Function NewList() As TTEditListView
+        Dim list As New TTEditListView With {.Size = New Size(700, 500), .Location = New Point(10, 10), .CanModify = True}
+        list.ColumnsHeaderAdd("Entry", 250)
+        list.ColumnsHeaderAdd("Value", 250)
+        list.ColumnsHeaderAdd("MCTC 1", 150)
+        list.ModificableColumn = 2
+        Return list
+    End Function
+
+    <Fact>
+    Public Sub L11_ListEditorChangesAnIniValueInPlaceAndSavesIt()
+        Dim ini As String = Lines("bench.ini", "[Main]", "Name=Bench", "Port=1", "[Mode]", "Demo=N")
+        Run(Sub()
+                Dim list As TTEditListView = NewList()
+                list.PredefinedValues.Add("2")
+                Dim f As Form = Stage("L11", New Size(720, 520), list)
+                list.LoadGenericFileListView(ini)
+                Assert.Equal({"Main", "Name", "Port", "Mode", "Demo"}, list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
+                Dim combo As ComboBox = EditRow(list, "Port")
+                Assert.True(combo.Visible)
+                Assert.Equal({"1", "2"}, combo.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray())
+                combo.Text = "2"
+                GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(list, {New KeyPressEventArgs(ChrW(13))})
+                Assert.False(combo.Visible)
+                Assert.Empty(list.SaveAllData().Cast(Of TTErrorClass))
+                f.Close()
+            End Sub)
+        Assert.Contains("Port=2" & vbCrLf, File.ReadAllText(ini))
+        Assert.Contains("Name=Bench" & vbCrLf, File.ReadAllText(ini))
+    End Sub
+
+    <Fact>
+    Public Sub L11_ListEditorShowsAnMctcFileWithItsChecks()
+        Dim w As New MctcFiles()
+        MctcSignTests.FreshSigner(True, New Security.Cryptography.RSACryptoServiceProvider(1024))
+        Dim ac2 As String = w.Write(".ac2", "Colore=VERDE")
+        Run(Sub()
+                Dim list As TTEditListView = NewList()
+                list.ListType = TTEditListView.ListTypeEn.ACC_AC2
+                Dim f As Form = Stage("L11-ac2", New Size(720, 520), list)
+                list.LoadAccFileListView(ac2, w.CheckDir, w.MctcIni, TTVehicle.enVehicleType.LIGHT_VEHICLE)
+                Assert.Equal(Color.Red, list.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Colore").BackColor)
+                Assert.DoesNotContain(list.Items.Cast(Of ListViewItem), Function(i) i.Text = "Vis_Freni")
+                Dim combo As ComboBox = EditRow(list, "Colore")
+                Assert.Equal({"VERDE", "ROSSO", "BLU"}, combo.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray())
+                Shot(f, "L11-ac2")
+                Assert.Contains(list.SaveAllData().Cast(Of TTErrorClass), Function(e) e.ErrorCode = TTErrorClass.enErrorCode.ERR_MCTC_VALUE_FORMAT AndAlso e.EntryName = "Colore")
+                list.CloseFile()
+                f.Close()
+            End Sub)
+    End Sub
 End Class

@@ -35,6 +35,8 @@ Public Class TTEditListView
     Private myTranslatorVar As ObroLor.RenvoNia
 
     Private TTFileMCTC As CyreZo.TTViewFileMCTC
+    ''' <summary>The INI shown by LoadGenericFileListView, which SaveAllData writes back.</summary>
+    Private GenericFileName As String
 
     Private CompareWithVar As String = Nothing
     Private FileToCompare As CyreZo.TTCommonAccPre
@@ -783,6 +785,7 @@ Public Class TTEditListView
         VScrollBar1.Maximum = MyList.Items.Count - 1
     End Sub
     Public Sub LoadGenericFileListView(ByVal FileName As String)
+        GenericFileName = FileName
 
         Dim iniFile As CyreZo.TTConfigurationFile
         iniFile = New CyreZo.TTConfigurationFile(FileName)
@@ -1113,6 +1116,11 @@ Public Class TTEditListView
     ''' </summary>
     Public Function SaveAllData() As CyreZo.TTListErrors
         Dim CurrentSection As String = Nothing
+        Dim GenericFile As CyreZo.TTConfigurationFile = Nothing
+        If TTFileMCTC Is Nothing Then
+            GenericFile = New CyreZo.TTConfigurationFile(GenericFileName)
+            GenericFile.ReadFromFileWithoutCheck()
+        End If
 
         For Each myItem As ListViewItem In MyList.Items
             If myItem.SubItems.Count > 1 Then
@@ -1121,7 +1129,9 @@ Public Class TTEditListView
                 MyEntry = myItem.SubItems(0).Text
                 MyValue = myItem.SubItems(1).Text
 
-                If Not CurrentSection Is Nothing Then
+                If GenericFile IsNot Nothing AndAlso CurrentSection IsNot Nothing Then
+                    GenericFile(CurrentSection, MyEntry) = MyValue
+                ElseIf Not CurrentSection Is Nothing Then
                     TTFileMCTC(CurrentSection, MyEntry) = MyValue
                 End If
             Else
@@ -1131,6 +1141,17 @@ Public Class TTEditListView
                 CurrentSection = myItem.SubItems(0).Text
             End If
         Next
+
+        If GenericFile IsNot Nothing Then
+            ' CloseFile empties the file's own list, so its errors are copied first.
+            GenericFile.WriteToFile()
+            Dim Errors As New CyreZo.TTListErrors
+            For Each ErrorObject As CyreZo.TTErrorClass In GenericFile.ErrorsList
+                Errors.Add(ErrorObject)
+            Next
+            GenericFile.CloseFile()
+            Return Errors
+        End If
 
         TTFileMCTC.WriteToFile()
 
