@@ -156,4 +156,64 @@ Public Class MenuEditorTests
                 f.Close()
             End Sub)
     End Sub
+
+    Private Shared Function Part(Of T)(owner As Object, name As String) As T
+        Return CType(owner.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(owner, Nothing), T)
+    End Function
+
+    <Fact>
+    Public Sub L12_BenchSetUpLoadsItsChoicesAndSavesThem()
+        Dim txt As String = Path.Combine(dir, "Txt")
+        Directory.CreateDirectory(txt)
+        Dim tests As String = Lines("Tests.cfg", "[Tests]", "ITA=ITALY;ITA", "DEU=GERMANY;ENG", "[Languages]", "ITA=ITALIANO", "ENG=ENGLISH")
+        Lines("Txt/Bench.mdl", "[OfficialTest]", "TestProcedure=S;Default:ITA;ALL_OTHER_VALUES;")
+        For Each proc In {"ITA", "DEU"}
+            Lines("Txt/Bench" & proc & ".mdl", "[Language]", "ProgramLanguage=S;Default:ITA;ALL_OTHER_VALUES;", "PrintLanguage=S;Default:ITA;ALL_OTHER_VALUES;",
+                  "[WorkMode]", "Demo=S;Default:N;Y;", "[Communication]", "Com=S;Default:1;ALL_OTHER_VALUES;", "[Device]", "Name=S;Default:DevB;ALL_OTHER_VALUES;")
+        Next
+        Lines("Txt/MsgBenchITA.ITA", "")
+        Lines("Txt/MsgBenchDEU.ENG", "")
+        TTDeviceConfig.GetSerialPorts()
+        Dim read As String = Nothing
+        Dim saved As New List(Of Boolean)
+        Run(Sub()
+                Dim bench As New TTDeviceConfig With {.FullPathName_TestCfgFile = tests, .FullPath_TxtDirectory = txt, .ApplicationName_WithoutExt = "Bench", .Location = New Point(0, 0),
+                    .SectionName_DeviceConfigured = "Device", .EntryName_DeviceConfigured = "Name", .Text_ForRdBtnDevices = New Specialized.StringCollection From {"DevA", "DevB"}}
+                AddHandler bench.DeviceReadInCfgFile, Sub(v) read = v
+                AddHandler bench.CheckedChange_DeviceColumn1, Sub(i, name) bench.EntryValue_DeviceSelected = name
+                AddHandler bench.ConfigurationSavingStatus, Sub(sender, ok, recreate) saved.Add(ok)
+                Dim f As Form = Stage("L12", New Size(bench.Width, bench.Height), bench)
+                bench.LoadDeviceConfig()
+                Shot(f, "L12")
+                Dim items = Function(combo As String) Part(Of ComboBox)(bench, combo).Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray()
+                Assert.Equal({"ITALY", "GERMANY"}, items("CmbProcedure"))
+                Assert.Equal("ITALY", Part(Of ComboBox)(bench, "CmbProcedure").Text)
+                Assert.Equal({"ITALIANO"}, items("CmbLanguage"))
+                Assert.Equal(IO.Ports.SerialPort.GetPortNames().Select(Function(n) "COM" & (CInt(n.Substring(9)) + 1)).ToArray(), items("CmbSerialPortDevice1"))
+                Assert.True(Part(Of RadioButton)(bench, "RdBtnWork").Checked)
+                Assert.Equal("DevB", read)
+                Assert.Equal({"DevA", "DevB"}, {Part(Of RadioButton)(bench, "RdBtn1").Text, Part(Of RadioButton)(bench, "RdBtn2").Text})
+                Assert.True(File.Exists(Path.Combine(dir, "CFG", "Bench.ini")))
+                Assert.True(File.Exists(Path.Combine(dir, "CFG", "BenchITA.ini")))
+
+                bench.CalculatePasswordLevel()
+                Assert.Equal(TTDeviceConfig.LEVEL_PASSWORD.NO_PWD, CType(bench.PasswordLevel, TTDeviceConfig.LEVEL_PASSWORD))
+                Part(Of RadioButton)(bench, "RdBtnDemo").Checked = True
+                bench.CalculatePasswordLevel()
+                Assert.Equal(TTDeviceConfig.LEVEL_PASSWORD.PWD_FIRST_LEVEL, CType(bench.PasswordLevel, TTDeviceConfig.LEVEL_PASSWORD))
+                Part(Of ComboBox)(bench, "CmbProcedure").SelectedIndex = 1
+                Assert.Equal({"ENGLISH"}, items("CmbLanguage"))
+                bench.CalculatePasswordLevel()
+                Assert.Equal(TTDeviceConfig.LEVEL_PASSWORD.PWD_SECOND_LEVEL, CType(bench.PasswordLevel, TTDeviceConfig.LEVEL_PASSWORD))
+                Part(Of RadioButton)(bench, "RdBtn1").Checked = True
+                bench.SaveDeviceConfigurations()
+                f.Close()
+            End Sub)
+        Assert.Equal({True}, saved.ToArray())
+        Assert.Contains("TestProcedure=DEU" & vbCrLf, File.ReadAllText(Path.Combine(dir, "CFG", "Bench.ini")))
+        Dim deu As String = File.ReadAllText(Path.Combine(dir, "CFG", "BenchDEU.ini"))
+        For Each line In {"ProgramLanguage=ENG", "Demo=Y", "Com=1", "Name=DevA"}
+            Assert.Contains(line & vbCrLf, deu)
+        Next
+    End Sub
 End Class
