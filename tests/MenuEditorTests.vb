@@ -216,4 +216,57 @@ Public Class MenuEditorTests
             Assert.Contains(line & vbCrLf, deu)
         Next
     End Sub
+
+    ''' <summary>The first visible form of a library-internal type, by its name.</summary>
+    Private Shared Function OpenOf(typeName As String) As Form
+        Dim found As Form = Nothing
+        WaitFor(Function()
+                    found = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = typeName)
+                    Return found IsNot Nothing
+                End Function)
+        Return found
+    End Function
+
+    <Fact>
+    Public Sub L8b_VehiclePickerListsTodaysAc2AndReadsTheChosenOne()
+        Dim w As New MctcFiles()
+        MctcSignTests.FreshSigner(True, New Security.Cryptography.RSACryptoServiceProvider(1024))
+        Dim folder As String = Path.Combine(w.Root, "ac2")
+        Directory.CreateDirectory(folder)
+        For Each v In {("000001", "AA111AA", MctcFiles.Today), ("000002", "BB222BB", MctcFiles.Today), ("000003", "CC333CC", "01012001")}
+            File.Move(w.Write(".ac2", "Targa=" & v.Item2, "DataAccettazione=" & v.Item3), Path.Combine(folder, Date.Now.ToString("yy") & v.Item1 & ".ac2"))
+        Next
+        Dim bin As String = AppDomain.CurrentDomain.BaseDirectory
+        Dim picker As New JalbeTra.PriraLix.TTMCTCNetAc2(bin, "ENG", "Bench", False)
+        Dim chosen As TTVehicle = Nothing
+        Post(Sub() chosen = picker.SelectAc2File(folder, "1", True, False, Nothing))
+        Dim list As Form = OpenOf("VehiclesList")
+        Assert.NotNull(list)
+        Run(Sub()
+                Dim plates As ListView = Part(Of ListView)(list, "PlateList")
+                Assert.Equal({"AA111AA", "BB222BB"}, plates.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text).OrderBy(Function(t) t).ToArray())
+                Shot(list, "L8b")
+                Dim second As ListViewItem = plates.Items.Cast(Of ListViewItem).First(Function(i) i.SubItems(1).Text = "BB222BB")
+                second.Selected = True
+                Part(Of Button)(list, "F1").PerformClick()
+            End Sub)
+        Assert.True(WaitFor(Function() chosen IsNot Nothing))
+        Assert.Equal("BB222BB", chosen.Plate)
+        Assert.Equal(chosen.FileName, picker.SelectedFileName)
+
+        Dim wanted As New JalbeTra.PriraLix.TTListOfMCTCSection
+        wanted.Add("DatiLibrettoVeicolo", "Targa")
+        wanted.Add("DatiLibrettoVeicolo", "Colore")
+        Assert.True(Run(Function() picker.ReadSelectedAc2File(wanted, w.CheckDir)))
+        Assert.Equal({"BB222BB", "BLU"}, {wanted.Item("DatiLibrettoVeicolo", "Targa"), wanted.Item("DatiLibrettoVeicolo", "Colore")})
+
+        Dim empty As String = Path.Combine(w.Root, "none")
+        Directory.CreateDirectory(empty)
+        Post(Sub() picker.SelectAc2File(empty, "1", True, False, Nothing))
+        Dim popup As Form = OpenOf("MsgWindow")
+        Assert.NotNull(popup)
+        Dim infos As Specialized.StringCollection = Run(Function() Part(Of Specialized.StringCollection)(popup, "Infos"))
+        Assert.Equal(New JalbeTra.ObroLor.RenvoNia(Path.Combine(bin, "MsgJalbeTra.ENG")).TranslateMessage("1300"), infos(0))
+        Run(Sub() popup.Close())
+    End Sub
 End Class
