@@ -64,6 +64,8 @@ Public Class MenuEditorTests
             "[Tools]", "Info=SPX|Tools|", "ImgPath=", "Item1=SPX|First|" & Script("first"), "Item2=SPX|Second|" & Script("second"), "Item3=SPX_USE|Notes")
         Dim cfg As New TTConfigurationFile(ini)
         cfg.ReadFromFile()
+        ' The menu items load IMG/ok.ico from the working folder, the library's folder.
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
         Dim used As New List(Of String)
         Dim onUse As TTButtonMenu.UserItemClickedEventHandler = Sub(id) used.Add(id)
         AddHandler TTButtonMenu.UserItemClicked, onUse

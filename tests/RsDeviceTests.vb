@@ -67,7 +67,8 @@ Public Class RsDeviceTests
         Assert.Equal(2, dev.Received.Count)
         Dim cases As New Dictionary(Of String, RsEsitoObject.enError) From {
             {"nak", RsEsitoObject.enError.NAK}, {"cod E12", RsEsitoObject.enError.DEVICE_CODE_ERROR}, {"type", RsEsitoObject.enError.ERROR_TYPE},
-            {"address", RsEsitoObject.enError.ERROR_ADDRESS}, {"command", RsEsitoObject.enError.ERROR_COMMAND}, {"checksum", RsEsitoObject.enError.ERROR_ANSWER_RECEIVED}}
+            {"address", RsEsitoObject.enError.ERROR_ADDRESS}, {"command", RsEsitoObject.enError.ERROR_COMMAND}, {"frame", RsEsitoObject.enError.TIMEOUT_ERROR},
+            {"checksum", RsEsitoObject.enError.ERROR_ANSWER_RECEIVED}}
         For Each c In cases
             For i As Integer = 1 To 3
                 dev.Faults.Enqueue(c.Key)

@@ -8,7 +8,7 @@
 ' random bytes as hex), the "@" values RC4-encrypted with the salt and its key, and the CRC field:
 ' the CRC-32 of the plain values joined, as eight hex digits, RC4-encrypted. A frame with a bad
 ' checksum or an unknown command gets NAK. Each entry of Faults spoils one answer, in turn: "nak",
-' "cod <code>", "checksum", "crc", "type", "address" or "command".
+' "cod <code>", "checksum", "crc", "frame" (no STX), "type", "address" or "command".
 Imports System.IO
 Imports System.Runtime.InteropServices
 Imports System.Text
@@ -101,7 +101,7 @@ Public Class Device
         Dim text As String = String.Join(ETB, head.Concat(payload))
         Dim sumText As String = Sum(text)
         If fault = "checksum" Then sumText = If(sumText = "00", "01", "00")
-        Dim bytes As Byte() = (STX & text & sumText & ETX).Select(Function(c) CByte(AscW(c) And 255)).ToArray()
+        Dim bytes As Byte() = (If(fault = "frame", "", STX) & text & sumText & ETX).Select(Function(c) CByte(AscW(c) And 255)).ToArray()
         write(Master, bytes, New IntPtr(bytes.Length))
     End Sub
 

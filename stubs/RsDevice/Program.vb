@@ -1,7 +1,7 @@
 ' The RS device stand-in as a program: RsDevice <checkRs2.ini> <type> <address> [<key as hex>]
 ' It prints the port to open, then takes lines on standard input:
 '   set <command> <value>|<value>...   the values it answers to that command
-'   fault <nak|cod <code>|checksum|crc|type|address|command>   spoils one more answer
+'   fault <nak|cod <code>|checksum|crc|frame|type|address|command>   spoils one more answer
 '   quit
 ' Run the caller with LD_PRELOAD=<this folder's build>/ptyshim.so, so that its SerialPort can open
 ' the pseudo-terminal.
