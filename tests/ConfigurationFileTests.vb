@@ -14,10 +14,6 @@ Public Class ConfigurationFileTests
         Return f
     End Function
 
-    Private Shared Function Codes(file As CyreZo) As TTErrorClass.enErrorCode()
-        Return file.ErrorsList.Cast(Of TTErrorClass).Select(Function(e) e.ErrorCode).ToArray()
-    End Function
-
     <Fact>
     Public Sub L13a_IniFileIsReadChangedWrittenAndReadBack()
         Dim f As String = Write("a.ini", "[Main]" & vbLf & "Name=Bench" & vbLf & "Port=COM1" & vbLf & "[Old]" & vbLf & "X=1" & vbLf)
@@ -44,16 +40,16 @@ Public Class ConfigurationFileTests
     Public Sub L13a_MissingFileSectionOrEntryAndMissingCrLfAreReportedNotThrown()
         Dim missing As New TTConfigurationFile(Path.Combine(dir, "none.ini"))
         missing.ReadFromFile()
-        Assert.Contains(TTErrorClass.enErrorCode.ERR_FIND_FILE, Codes(missing))
+        Assert.Contains(TTErrorClass.enErrorCode.ERR_FIND_FILE, MctcFiles.Codes(missing))
         Dim noCrLf As New TTConfigurationFile(Write("b.ini", "[Main]" & vbLf & "Name=Bench"))
         File.WriteAllText(noCrLf.FileName, "[Main]" & vbCrLf & "Name=Bench")
         noCrLf.ReadFromFile()
-        Assert.Contains(TTErrorClass.enErrorCode.ERR_FILE_FORMAT, Codes(noCrLf))
+        Assert.Contains(TTErrorClass.enErrorCode.ERR_FILE_FORMAT, MctcFiles.Codes(noCrLf))
         Dim good As New TTConfigurationFile(Write("b2.ini", "[Main]" & vbLf & "Name=Bench" & vbLf))
         good.ReadFromFile()
         Assert.Equal("", good("Nope", "Name"))
         Assert.Equal("", good("Main", "Nope"))
-        Assert.Equal({TTErrorClass.enErrorCode.ERR_SECTION_NOT_FOUND, TTErrorClass.enErrorCode.ERR_ENTRY_NOT_FOUND}, Codes(good))
+        Assert.Equal({TTErrorClass.enErrorCode.ERR_SECTION_NOT_FOUND, TTErrorClass.enErrorCode.ERR_ENTRY_NOT_FOUND}, MctcFiles.Codes(good))
     End Sub
 
     <Fact>
@@ -62,7 +58,7 @@ Public Class ConfigurationFileTests
         Dim f As String = Write("c.ini", "[Main]" & vbLf & "Name=Mine" & vbLf & "Mode=FAST" & vbLf & "Extra=1" & vbLf & "[Gone]" & vbLf & "Y=2" & vbLf)
         Dim ini As New TTConfigurationFile(f, model)
         ini.ReadFromFile()
-        Assert.False(ini.ContainsErrorsOrWarnings(), String.Join(",", Codes(ini)))
+        Assert.False(ini.ContainsErrorsOrWarnings(), String.Join(",", MctcFiles.Codes(ini)))
         Assert.Equal("Mine", ini("Main", "Name"))
         Assert.Equal("ENG", ini("Main", "Lang"))
         Assert.Equal("WORK", ini("Main", "Mode"))
@@ -122,23 +118,23 @@ Public Class ConfigurationFileTests
         Dim safe As New TTSafeConfigurationFile(f)
         safe("Main", "Level") = "3"
         safe.WriteToFile()
-        Assert.False(safe.ContainsErrorsOrWarnings(), String.Join(",", Codes(safe)))
+        Assert.False(safe.ContainsErrorsOrWarnings(), String.Join(",", MctcFiles.Codes(safe)))
         Assert.Matches("^\[IntegrityChecks\]\r\nIntegrityCode=[0-9A-F]+\r\n\[Main\]\r\nLevel=3\r\n\r\n$", File.ReadAllText(f))
 
         Dim back As New TTSafeConfigurationFile(f)
         back.ReadFromFile()
-        Assert.False(back.ContainsErrorsOrWarnings(), String.Join(",", Codes(back)))
+        Assert.False(back.ContainsErrorsOrWarnings(), String.Join(",", MctcFiles.Codes(back)))
         Assert.Equal("3", back("Main", "Level"))
         back("Main", "Level") = "4"
         back.WriteToFileAndClose()
         Dim again As New TTSafeConfigurationFile(f)
         again.ReadFromFile()
-        Assert.False(again.ContainsErrorsOrWarnings(), String.Join(",", Codes(again)))
+        Assert.False(again.ContainsErrorsOrWarnings(), String.Join(",", MctcFiles.Codes(again)))
 
         File.WriteAllText(f, File.ReadAllText(f).Replace("Level=4", "Level=9"))
         Dim edited As New TTSafeConfigurationFile(f)
         edited.ReadFromFile()
-        Assert.Contains(TTErrorClass.enErrorCode.ERR_CHECKSUM_ERROR, Codes(edited))
+        Assert.Contains(TTErrorClass.enErrorCode.ERR_CHECKSUM_ERROR, MctcFiles.Codes(edited))
     End Sub
 
     Public Enum Alias1

@@ -52,7 +52,7 @@ Public Class DisplayTests
         Return bmp
     End Function
 
-    Private Shared Sub Settle()
+    Friend Shared Sub Settle()
         For i = 1 To 10
             Application.DoEvents()
             Threading.Thread.Sleep(30)

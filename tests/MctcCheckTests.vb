@@ -13,7 +13,7 @@ Public Class MctcCheckTests
     Private Function ReadPr2(ParamArray changes() As String) As Code()
         Dim f As New TTPr2File(w.Write(".PR2", changes), w.CheckDir, w.MctcIni)
         f.ReadFromFile()
-        Assert.Equal(MctcFiles.Codes(f), Utilities.IsFilePrePr2Ok(f.FileName, w.CheckDir, w.MctcIni).Cast(Of TTErrorClass).Select(Function(e) e.ErrorCode).ToArray())
+        Assert.Equal(MctcFiles.Codes(f), MctcFiles.Codes(Utilities.IsFilePrePr2Ok(f.FileName, w.CheckDir, w.MctcIni)))
         Return MctcFiles.Codes(f)
     End Function
 
@@ -66,7 +66,7 @@ Public Class MctcCheckTests
             {sum.Substring(0, 186), Code.ERR_MCTC_CHECKSUM_HOMOL}}
         For Each c In cases
             File.WriteAllText(Path.Combine(w.Root, MctcFiles.Stem & ".AC2"), signed.Replace(sum, c.Key))
-            Assert.Equal({c.Value}, Utilities.IsFileAccAc2Ok(Path.Combine(w.Root, MctcFiles.Stem & ".AC2"), w.CheckDir, w.MctcIni).Cast(Of TTErrorClass).Select(Function(e) e.ErrorCode).ToArray())
+            Assert.Equal({c.Value}, MctcFiles.Codes(Utilities.IsFileAccAc2Ok(Path.Combine(w.Root, MctcFiles.Stem & ".AC2"), w.CheckDir, w.MctcIni)))
         Next
     End Sub
 

@@ -60,6 +60,10 @@ Public Class MctcFiles
     End Function
 
     Public Shared Function Codes(file As CyreZo) As TTErrorClass.enErrorCode()
-        Return file.ErrorsList.Cast(Of TTErrorClass).Select(Function(e) e.ErrorCode).ToArray()
+        Return Codes(file.ErrorsList)
+    End Function
+
+    Public Shared Function Codes(errors As TTListErrors) As TTErrorClass.enErrorCode()
+        Return errors.Cast(Of TTErrorClass).Select(Function(e) e.ErrorCode).ToArray()
     End Function
 End Class

@@ -65,7 +65,7 @@ Public Class MctcTwinTests
         f.ReadFromFile()
         Assert.True(f.Mctc1AliasExists)
         Assert.True(f.ContainsErrorsOrWarnings())
-        Assert.Equal({Code.ERR_MCTC_SPECIAL_CHECK_UGUALEAC2}, f.ErrorsList.Cast(Of TTErrorClass).Select(Function(e) e.ErrorCode).ToArray())
+        Assert.Equal({Code.ERR_MCTC_SPECIAL_CHECK_UGUALEAC2}, MctcFiles.Codes(f.ErrorsList))
         Assert.Equal("Targa", f.ErrorsList(0).EntryName)
 
         Dim own As New TTAc2File(ac2, w.CheckDir, "1", w.MctcIni)

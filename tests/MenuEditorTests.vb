@@ -41,10 +41,7 @@ Public Class MenuEditorTests
     End Function
 
     Private Shared Sub Shot(f As Form, name As String)
-        For i = 1 To 10
-            Application.DoEvents()
-            Threading.Thread.Sleep(30)
-        Next
+        DisplayTests.Settle()
         If Environment.GetEnvironmentVariable("SHOTS") Is Nothing Then Exit Sub
         Using bmp As New Bitmap(f.Width, f.Height), g As Graphics = Graphics.FromImage(bmp)
             g.CopyFromScreen(f.Location, Point.Empty, f.Size)

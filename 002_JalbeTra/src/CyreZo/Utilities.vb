@@ -656,7 +656,7 @@ Namespace CyreZo
         ''' <summary>
         ''' A copy of a file's errors: CloseFile empties the file's own list.
         ''' </summary>
-        Private Function CopyOfErrors(ByVal Errors As TTListErrors) As TTListErrors
+        Friend Function CopyOfErrors(ByVal Errors As TTListErrors) As TTListErrors
             Dim Copy As New TTListErrors
             For Each ErrorObject As TTErrorClass In Errors
                 Copy.Add(ErrorObject)

@@ -1143,12 +1143,8 @@ Public Class TTEditListView
         Next
 
         If GenericFile IsNot Nothing Then
-            ' CloseFile empties the file's own list, so its errors are copied first.
             GenericFile.WriteToFile()
-            Dim Errors As New CyreZo.TTListErrors
-            For Each ErrorObject As CyreZo.TTErrorClass In GenericFile.ErrorsList
-                Errors.Add(ErrorObject)
-            Next
+            Dim Errors As CyreZo.TTListErrors = CyreZo.Utilities.CopyOfErrors(GenericFile.ErrorsList)
             GenericFile.CloseFile()
             Return Errors
         End If
