@@ -17,28 +17,31 @@ Public Class ACAsaHostStartTests
         Assert.Empty(Directory.GetFiles(fx.Work, "*_AsanetResult.xml"))
     End Sub
 
+    ''' <summary>
+    ''' Runs the program in the folder through "Tests.exe start" (Program.vb), on a display with a tray
+    ''' (tests/run starts one), and gives its exit code, or -1 if it did not end.
+    ''' </summary>
+    Private Shared Function StartProgram(folder As String, ByRef output As String) As Integer
+        Dim exe As String = GetType(ACAsaHostStartTests).Assembly.Location
+        Dim p As Process = Process.Start(New ProcessStartInfo("mono", """" & exe & """ start """ & folder & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim read = p.StandardOutput.ReadToEndAsync()
+        If Not p.WaitForExit(60000) Then
+            p.Kill()
+            Return -1
+        End If
+        output = read.Result
+        Return p.ExitCode
+    End Function
+
     <Fact>
-    Public Sub A1_MissingServiceFileWarnsAndCloses()
+    Public Sub A1_MissingServiceFileWarnsAndEnds()
         Dim empty As String = Path.Combine(Path.GetTempPath(), "acasahost-empty-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(empty)
         File.WriteAllText(Path.Combine(empty, "OK_Services.xml"), "<AwnServices><DmsFolder>DMS</DmsFolder></AwnServices>")
-        Dim form As frmMain = Nothing
-        Try
-            Environment.CurrentDirectory = empty
-            Post(Sub()
-                     form = New frmMain
-                     form.Show()
-                 End Sub)
-            Dim warning As Form = Nothing
-            Assert.True(WaitFor(Function()
-                                    warning = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "RENTADEXAsaHost")
-                                    Return warning IsNot Nothing
-                                End Function))
-            Run(Sub() warning.Close())
-            Assert.True(WaitFor(Function() form IsNot Nothing AndAlso (form.IsDisposed OrElse Not form.Visible)))
-        Finally
-            Environment.CurrentDirectory = fx.Work
-        End Try
+        Dim output As String = Nothing
+        Assert.Equal(0, StartProgram(empty, output))
+        Assert.Contains("warning", output)
+        Assert.DoesNotContain("captions", output)
     End Sub
 
     <Fact>
@@ -86,7 +89,13 @@ Public Class ACAsaHostStartTests
     <Fact>
     Public Sub A10_CloseAsksAndNoKeepsRunning()
         Post(Sub() fx.Host.btnESC.PerformClick())
-        Press(OpenForm(Of msgBox)(), "Esc")
+        Dim box As msgBox = OpenForm(Of msgBox)()
+        Dim part = Function(name As String) Run(Function() CType(GetType(JalbeTra.ValsaTra.TTMsgWindow).GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box, Nothing), Control))
+        Dim question As Control = part("Info1")
+        Assert.Equal("Close ACAsaHost?", question.Text)
+        Dim whole As Boolean = Run(Function() question.Height >= question.CreateGraphics().MeasureString(question.Text, question.Font).Height AndAlso question.Bottom <= part("Esc").Top)
+        Press(box, "Esc")
+        Assert.True(whole)
         Assert.True(WaitFor(Function() Not Application.OpenForms.OfType(Of msgBox).Any(Function(f) f.Visible)))
         Assert.False(gblnCloseAll)
         Assert.True(Run(Function() fx.Host.Visible))
@@ -94,10 +103,11 @@ Public Class ACAsaHostStartTests
     End Sub
 
     <Fact>
-    Public Sub A10_CloseWithYesEndsTheProcess()
-        Dim exe As String = GetType(ACAsaHostStartTests).Assembly.Location
-        Dim p As Process = Process.Start(New ProcessStartInfo("mono", """" & exe & """ close-yes """ & NewWorkFolder() & """") With {.UseShellExecute = False})
-        Assert.True(p.WaitForExit(60000))
-        Assert.Equal(0, p.ExitCode)
+    Public Sub A1_A10_TheStartedProgramShowsItsCaptionsAndYesEndsIt()
+        Dim output As String = Nothing
+        Dim ended As Integer = StartProgram(NewWorkFolder(), output)
+        Dim light As Integer() = output.Split({vbLf}, StringSplitOptions.None).Single(Function(l) l.StartsWith("captions ")).Split(" "c).Skip(1).Select(Function(n) CInt(n)).ToArray()
+        Assert.True(light.All(Function(n) n > 50), output)
+        Assert.Equal(0, ended)
     End Sub
 End Class

@@ -52,6 +52,7 @@ Public Class HostFixture
                 cliRentadexAsaHostBroadCast.Close()
                 If UDP_ThreadReceive IsNot Nothing Then UDP_ThreadReceive.Abort()
                 Host.AwnOrderClient1.Active = False
+                Host.NotifyIcon.Visible = False
                 Host.Dispose()
             End Sub)
     End Sub

@@ -1,22 +1,53 @@
+Imports System.Drawing
 Imports ACAsaHost
 
 ''' <summary>
-''' "close-yes &lt;folder&gt;": starts frmMain there, presses X and answers Yes. The X button ends
-''' the process with code 0; were it to return, this exits with 3.
+''' "start &lt;folder&gt;": starts ACAsaHost there through its own Main, as the program starts, and
+''' plays its user: closes the warning of a missing service file ("warning"), prints how many light
+''' pixels each caption of the shown main window has ("captions N N"), presses X and answers Yes. The
+''' exit code is the program's.
 ''' </summary>
 Public Module Program
     Public Function Main(args As String()) As Integer
-        If args.Length < 2 OrElse args(0) <> "close-yes" Then Return 2
+        If args.Length < 2 OrElse args(0) <> "start" Then Return 2
         Environment.CurrentDirectory = args(1)
-        Dim host As New frmMain
-        host.Show()
-        Dim answer As New Timer With {.Interval = 500, .Enabled = True}
-        AddHandler answer.Tick, Sub()
-                                    Dim box = Application.OpenForms.OfType(Of msgBox).FirstOrDefault(Function(f) f.Visible)
-                                    If box IsNot Nothing Then Click(box, "F1")
-                                End Sub
-        Application.DoEvents()
-        host.btnESC.PerformClick()
-        Return 3
+        Dim seen As Integer = 0
+        Dim user As New Timer With {.Interval = 500, .Enabled = True}
+        AddHandler user.Tick, Sub()
+                                  Dim shown = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible).ToList()
+                                  Dim warning = shown.FirstOrDefault(Function(f) f.Text = "RENTADEXAsaHost")
+                                  Dim box = shown.OfType(Of msgBox).FirstOrDefault()
+                                  Dim host = shown.OfType(Of frmMain).FirstOrDefault()
+                                  If warning IsNot Nothing Then
+                                      Console.WriteLine("warning")
+                                      warning.Close()
+                                  ElseIf box IsNot Nothing Then
+                                      Click(box, "F1")
+                                  ElseIf host IsNot Nothing Then
+                                      seen += 1
+                                      If seen <> 3 Then Exit Sub
+                                      Console.WriteLine("captions " & Light(host.Label1) & " " & Light(host.Label2))
+                                      host.BeginInvoke(Sub() host.btnESC.PerformClick())
+                                  End If
+                              End Sub
+        Global.ACAsaHost.My.MyApplication.Main(args)
+        Return 0
+    End Function
+
+    ''' <summary>How many pixels of the control on the screen are light (its caption's text).</summary>
+    Private Function Light(c As Control) As Integer
+        Dim n As Integer
+        Using bmp As New Bitmap(c.Width, c.Height)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.CopyFromScreen(c.PointToScreen(Point.Empty), Point.Empty, c.Size)
+            End Using
+            For x = 0 To bmp.Width - 1
+                For y = 0 To bmp.Height - 1
+                    Dim p As Color = bmp.GetPixel(x, y)
+                    If Math.Min(p.R, Math.Min(p.G, p.B)) > 200 Then n += 1
+                Next
+            Next
+        End Using
+        Return n
     End Function
 End Module

@@ -11,7 +11,7 @@ Public Class StationsFixture
     Public Sub New()
         For Each s In {Ac788, Ac1234}
             s.Log = Sub(m) Return
-            s.Folder = Path.GetTempPath()
+            s.Folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "station-" & Guid.NewGuid().ToString("N"))).FullName
             s.Start()
         Next
     End Sub
@@ -43,9 +43,14 @@ Public Class StationTests
     Private Function Answers(s As Station, send As Action, answer As String) As Boolean
         Dim mark As Integer = s.Received.Count
         send()
+        Return Got(s, mark, answer)
+    End Function
+
+    ''' <summary>Waits until the station has taken each answer since the mark, as a message of its own.</summary>
+    Private Function Got(s As Station, mark As Integer, ParamArray answer() As String) As Boolean
         Return WaitFor(Function()
                            SyncLock s.Received
-                               Return s.Received.Skip(mark).Contains(answer)
+                               Return answer.All(Function(a) s.Received.Skip(mark).Contains(a))
                            End SyncLock
                        End Function)
     End Function
@@ -53,6 +58,14 @@ Public Class StationTests
     Private Sub AddOrder(order As String)
         File.WriteAllText(Path.Combine(fx.Dms, order & "_1.xml"), "<AwnSend><Order>" & order & "</Order><Pos>1</Pos><LicensePlate>X-" & order & "</LicensePlate><AwnOrder><OrderState>New</OrderState></AwnOrder></AwnSend>")
         Assert.True(WaitFor(Function() fx.Lines().Any(Function(l) l.Contains(";" & order & ";1;"))))
+    End Sub
+
+    ''' <summary>The station asks for the order list and has it, with the order in the state given.</summary>
+    Private Sub Listed(s As Station, order As String, state As String)
+        s.Command("list")
+        Assert.True(WaitFor(Function() s.OrderList IsNot Nothing AndAlso s.OrderList.Contains(";" & order & ";1;" & state & ";")))
+        ' The host takes what it reads at once as one message: the next command waits for it to take the confirmation.
+        Assert.True(WaitFor(Function() Station_TCP.Any(Function(t) t IsNot Nothing AndAlso t.stazione.SerialNumber = s.Serial AndAlso t.AsanetFileReceived)))
     End Sub
 
     Private Sub Result(s As Station, name As String)
@@ -85,17 +98,24 @@ Public Class StationTests
     <Fact>
     Public Sub A5_A6_StartAndStopFromTheStationThatStarted()
         AddOrder("5001")
-        Assert.True(Answers(st.Ac788, Sub() st.Ac788.Command("start 5001/1"), "AC788#W#ASASERVICE#OK#START"))
-        Assert.Contains("<OrderState>Start</OrderState>", fx.Answer("5001_1"))
-        Assert.True(WaitFor(Function() Row("788001").EndsWith("|Order:5001 Pos:1 in progress...")))
-        Assert.Contains(OrderStarted, Function(o) o.Order = "5001" AndAlso o.Pos = 1 AndAlso o.SerialNumber = "788001")
+        Listed(st.Ac788, "5001", "New")
+        Dim mark As Integer = st.Ac788.Received.Count
+        ' Busy with the list that the start brings, the station reads nothing more until it has asked
+        ' to stop, so the host's two answers reach it together: each must still be a message of its own.
+        SyncLock st.Ac788.Received
+            st.Ac788.Command("start 5001/1")
+            Assert.True(WaitFor(Function() Row("788001").EndsWith("|Order:5001 Pos:1 in progress...")))
+            Assert.Contains("<OrderState>Start</OrderState>", fx.Answer("5001_1"))
+            Assert.Contains(OrderStarted, Function(o) o.Order = "5001" AndAlso o.Pos = 1 AndAlso o.SerialNumber = "788001")
 
-        st.Ac1234.Command("stop 5001/1")
-        Threading.Thread.Sleep(1000)
-        Assert.Contains("<OrderState>Start</OrderState>", fx.Answer("5001_1"))
-        Assert.True(Answers(st.Ac788, Sub() st.Ac788.Command("stop 5001/1"), "AC788#W#ASASERVICE#OK#STOP#5001/1"))
+            st.Ac1234.Command("stop 5001/1")
+            Threading.Thread.Sleep(1000)
+            Assert.Contains("<OrderState>Start</OrderState>", fx.Answer("5001_1"))
+            st.Ac788.Command("stop 5001/1")
+            Assert.True(WaitFor(Function() Row("788001").EndsWith("|Ready...")))
+        End SyncLock
+        Assert.True(Got(st.Ac788, mark, "AC788#W#ASASERVICE#OK#START", "AC788#W#ASASERVICE#OK#STOP#5001/1"))
         Assert.Contains("<OrderState>Aborted</OrderState>", fx.Answer("5001_1"))
-        Assert.True(WaitFor(Function() Row("788001").EndsWith("|Ready...")))
         File.Delete(Path.Combine(fx.Dms, "Answers", "5001_1.xml"))
         st.Ac788.Command("stop 5001/1")
         Threading.Thread.Sleep(1000)
@@ -105,10 +125,12 @@ Public Class StationTests
     <Fact>
     Public Sub A7_ResultFinishesTheOrderOfTheStationThatStarted()
         AddOrder("5002")
+        Listed(st.Ac788, "5002", "New")
         Assert.True(Answers(st.Ac788, Sub() st.Ac788.Command("start 5002/1"), "AC788#W#ASASERVICE#OK#START"))
         Assert.True(Answers(st.Ac788, Sub() Result(st.Ac788, "5002_1_Y_AsanetResult.xml"), "AC788#W#SE#5002_1_Y_AsanetResult.xml#OK"))
         Assert.Contains("<OrderState>Finished</OrderState>", fx.Answer("5002_1"))
         Assert.Contains("<Result>OK</Result>", fx.Answer("5002_1"))
+        Assert.True(WaitFor(Function() st.Ac788.OrderList.Contains(";5002;1;Finished;")))
         Assert.True(File.Exists(Path.Combine(fx.Dms, "Answers", "5002_1_Y_AsanetResult.xml")))
     End Sub
 

@@ -124,6 +124,7 @@ Partial Class frmMain
         Me.Label1.Size = New System.Drawing.Size(124, 26)
         Me.Label1.TabIndex = 10
         Me.Label1.Text = "Orders List"
+        Me.Label1.UseCompatibleTextRendering = True
         '
         'Label2
         '
@@ -136,6 +137,7 @@ Partial Class frmMain
         Me.Label2.Size = New System.Drawing.Size(211, 26)
         Me.Label2.TabIndex = 11
         Me.Label2.Text = "Connected Stations"
+        Me.Label2.UseCompatibleTextRendering = True
         '
         'btnESC
         '

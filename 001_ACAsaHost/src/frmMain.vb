@@ -23,11 +23,13 @@ Public Class frmMain
 
         If arrProcess.Length > 1 Then
             MessageBox.Show("ACAsaHost is already Running", "ACAsaHost", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly, False)
+            NotifyIcon.Visible = False
             Me.Close()
             Exit Sub
         End If
 
         If Not ControlResources() Then
+            NotifyIcon.Visible = False
             Me.Close()
             Exit Sub
         End If
@@ -258,6 +260,8 @@ Public Class frmMain
         blnClosing = True
         msgBox.ShowDialog()
         If gblnCloseAll = True Then
+            ' Mono's clean-up touches a tray icon still shown after the window system is gone.
+            NotifyIcon.Visible = False
             Try
                 GEN_DisconnectAll()
                 If ThreadSearch IsNot Nothing Then

@@ -17,6 +17,7 @@ Public Class msgBoxAbort
         Dim texts As New StringCollection
         Title = AppTitle
         TypeMsgWindow = enTypeMsgWindow.WARNINGWINDOW
+        AutomaticallyRecomputeHeigh = True
         NumberButtons = 2
         texts.AddRange(New String() {"No", "Yes"})
         ButtonsText = texts

@@ -90,35 +90,43 @@ Public Class Station
         End Try
     End Sub
 
-    ''' <summary>Reads the host's messages; an order-list frame is read whole, then saved and confirmed.</summary>
+    ''' <summary>
+    ''' Reads the host's messages and handles every one in what it read, in order: an order-list frame
+    ''' once it is whole (saved and confirmed), any other message up to the next one, which starts
+    ''' with the station's type.
+    ''' </summary>
     Private Sub ReadHost(stream As NetworkStream)
         Dim pending As New List(Of Byte)
         Dim buffer(10239) As Byte
+        Dim fileHead As String = StationType & "#W#ASALIST#I#"
+        Dim dataHead As String = StationType & "#W#ASALIST#D#"
         Try
             While True
                 Dim n As Integer = stream.Read(buffer, 0, buffer.Length)
                 If n = 0 Then Exit While
                 pending.AddRange(buffer.Take(n))
-                Dim text As String = Encoding.ASCII.GetString(pending.ToArray())
-                Dim fileHead As String = StationType & "#W#ASALIST#I#"
-                Dim dataHead As String = StationType & "#W#ASALIST#D#"
-                If text.StartsWith(fileHead) Then
-                    Dim fields() As String = text.Split("#"c)
-                    Dim start As Integer = text.IndexOf(dataHead)
-                    If start < 0 OrElse fields.Length < 8 Then Continue While
-                    start += dataHead.Length
-                    Dim length As Integer = CInt(fields(7))
-                    If pending.Count < start + length Then Continue While
-                    ' Logged first: a caller that sees OrderList also finds the message.
-                    Got(text.Substring(0, start) & "<" & length & " bytes>")
-                    OrderList = Encoding.ASCII.GetString(pending.ToArray(), start, length)
-                    File.WriteAllText(Path.Combine(Folder, fields(6).Split("\"c).Last()), OrderList)
-                    pending.RemoveRange(0, start + length)
-                    Send(StationType & "#W#ASALIST#OK")
-                Else
-                    Got(text)
-                    pending.Clear()
-                End If
+                While pending.Count > 0
+                    Dim text As String = Encoding.ASCII.GetString(pending.ToArray())
+                    If text.StartsWith(fileHead) Then
+                        Dim fields() As String = text.Split("#"c)
+                        Dim start As Integer = text.IndexOf(dataHead)
+                        If start < 0 OrElse fields.Length < 8 Then Exit While
+                        start += dataHead.Length
+                        Dim length As Integer = CInt(fields(7))
+                        If pending.Count < start + length Then Exit While
+                        ' Logged first: a caller that sees OrderList also finds the message.
+                        Got(text.Substring(0, start) & "<" & length & " bytes>")
+                        OrderList = Encoding.ASCII.GetString(pending.ToArray(), start, length)
+                        File.WriteAllText(Path.Combine(Folder, fields(6).Split("\"c).Last()), OrderList)
+                        pending.RemoveRange(0, start + length)
+                        Send(StationType & "#W#ASALIST#OK")
+                    Else
+                        Dim ends As Integer = text.IndexOf(StationType & "#", 1)
+                        If ends < 0 Then ends = text.Length
+                        Got(text.Substring(0, ends))
+                        pending.RemoveRange(0, ends)
+                    End If
+                End While
             End While
         Catch ex As IOException
         End Try
@@ -163,7 +171,8 @@ Public Class Station
             Case "start" : Send(StationType & "#W#ASASERVICE#" & w(1) & "#START")
             Case "stop" : Send(StationType & "#W#ASASERVICE#" & w(1) & "#STOP")
             Case "state" : Send(StationType & "#W#ASASERVICESTATE#" & w(1) & "#" & w(2))
-            Case "result" : SendResult(w(1), If(w.Length > 2, w(2), Path.GetFileName(w(1))))
+            Case "result"
+                If File.Exists(w(1)) Then SendResult(w(1), If(w.Length > 2, w(2), Path.GetFileName(w(1)))) Else Log("no file " & w(1))
             Case Else : Log("commands: list, start o/p, stop o/p, state o/p s, result file [name]")
         End Select
     End Sub
