@@ -34,6 +34,7 @@ Public Class MctcCheckTests
     <Fact>
     Public Sub L14a_EachBrokenRuleGivesItsCode()
         Assert.Empty(ReadPr2("Anno=2001|Note=OK"))
+        Assert.Empty(ReadPr2("-DataAccettazione"))
         Assert.Equal({Code.ERR_MCTC_ENTRIES_NOT_FOUND}, ReadPr2("-Targa"))
         Assert.Equal({Code.ERR_MCTC_ENTRIES_NOT_REQUIRED}, ReadPr2("Colore=BLU", "Anno=2001|Extra=1"))
         Assert.Equal({Code.ERR_MCTC_MANDATORY_VALUE}, ReadPr2("Targa="))
@@ -99,6 +100,13 @@ Public Class MctcCheckTests
         Dim bad As New TTPartialMCTCFile(section.Replace("BLU", "VERDE"), rules, w.MctcIni, w.Root)
         bad.ReadAndCheck()
         Assert.Equal({Code.ERR_MCTC_VALUE_FORMAT}, MctcFiles.Codes(bad))
+        Dim decimals As String = MctcFiles.Save(Path.Combine(w.CheckDir, "Check_d.ac2"), "[Misure]|Valore=1,N,0,5,2|")
+        Dim values As New Dictionary(Of String, Code()) From {{"2.50", {}}, {"2.5x", {Code.ERR_MCTC_VALUE_FORMAT}}}
+        For Each v In values
+            Dim part As New TTPartialMCTCFile("[Misure]" & vbCrLf & "Valore=" & v.Key & vbCrLf, decimals, w.MctcIni, w.Root)
+            part.ReadAndCheck()
+            Assert.Equal(v.Value, MctcFiles.Codes(part))
+        Next
     End Sub
 
     <Fact>

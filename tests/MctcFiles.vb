@@ -14,7 +14,7 @@ Public Class MctcFiles
 
     Private Const BookingRules As String = "[Prenotazione]|Linea=1,N,0,2,0|DataPrenotazione=1,D,0,8,0|DataAccettazione=0,D,0,8,0|" &
         "[DatiLibrettoVeicolo]|Targa=1,F,0,10,0|TipoVeicolo=1,F,0,20,0|DescrizioneVeicolo=1,F,0,20,0|Colore=0,P,0,10,0|Anno=0,A,0,4,0|Note=0,F,0,30,0|Alimentazione_1=0,F,0,40,0|Alimentazione_2=0,F,0,40,0|" &
-        "[OptionalEntry]|1=DatiLibrettoVeicolo-Note|[PredefinedValues]|DescrizioneVeicolo=AUTOVETTURA|TipoVeicolo=AUTOVETTURA|Colore=ROSSO-BLU|" &
+        "[OptionalEntry]|1=DatiLibrettoVeicolo-Note|2=Prenotazione-DataAccettazione|[PredefinedValues]|DescrizioneVeicolo=AUTOVETTURA|TipoVeicolo=AUTOVETTURA|Colore=ROSSO-BLU|" &
         "[SpecialChecks]|1=Prenotazione-DataPrenotazione-TODAY|"
     Private Const ResultRules As String = "[Vis_IdentificazioneVeicolo]|OraInizioControlli=1,H,0,6,0|Operatore=1,F,0,20,0|[Vis_Freni]|Freno=0,F,0,2,0|[EsitoComplessivo]|Esito=0,F,0,1,0|"
 

@@ -112,6 +112,14 @@ Public Class MctcTwinTests
         Dim doubles As TTListInfoVehicles = Utilities.GetDoublePlates(all)
         Assert.Equal({"BB222BB", "BB222BB"}, doubles.Cast(Of TTVehicle).Select(Function(v) v.Plate).ToArray())
         Assert.Equal({"AA111AA"}, all.Cast(Of TTVehicle).Select(Function(v) v.Plate).ToArray())
+        Dim plates As New TTListInfoVehicles
+        For Each p In {"A", "A", "B", "B", "C"}
+            Dim v As New TTVehicle
+            GetType(TTVehicle).GetProperty("Plate").SetValue(v, p, Nothing)
+            plates.Add(v)
+        Next
+        Assert.Equal({"B", "B", "A", "A"}, Utilities.GetDoublePlates(plates).Cast(Of TTVehicle).Select(Function(v) v.Plate).ToArray())
+        Assert.Equal({"C"}, plates.Cast(Of TTVehicle).Select(Function(v) v.Plate).ToArray())
 
         w.Write(".PR2")
         WriteAs(MctcFiles.Stem.Substring(0, 2) & "9" & MctcFiles.Stem.Substring(3), ".pre")
@@ -147,5 +155,13 @@ Public Class MctcTwinTests
         Dim back As New TTAc2File(ac2, w.CheckDir, "1", w.MctcIni)
         back.ReadFromFile()
         Assert.Empty(MctcFiles.Codes(back))
+
+        ' A type-Q entry lists the constants C1..Cn of its mctc.ini section.
+        MctcFiles.Save(w.MctcIni, "[IdentificazioneProtocollo]|Data=01012020|[Colori]|NumeroCostanti=2|C1=BIANCO|C2=BLU|")
+        Dim checks As String = Path.Combine(w.CheckDir, "Check_a.ac2")
+        File.WriteAllText(checks, File.ReadAllText(checks).Replace("Colore=0,P,", "Colore=0,Q,") & "[PredefinedMCTCValues]" & vbCrLf & "Colore=Colori" & vbCrLf)
+        Dim q As New TTViewFileMCTC(ac2, w.CheckDir, w.MctcIni, TTVehicle.enVehicleType.LIGHT_VEHICLE)
+        q.CreateDataEntry("Colore")
+        Assert.Equal({"BIANCO", "BLU"}, q.ListPredefinedValues.Cast(Of String).ToArray())
     End Sub
 End Class

@@ -16,8 +16,10 @@ Public Class RsDeviceTests
     Public Sub New()
         MctcFiles.Save(Path.Combine(w.Root, "checkRs2.ini"), "[CASSA]|CommandRs=GV,GP|[CASSA_GV]|Protected=N|Version=1|Info=Peso,Data|Peso=1,N,0,5,0|Data=1,D,0,8,0|" &
             "[CASSA_GP]|Protected=Y|Version=1|Info=CRC,Codice,Importo|CRC=1,I,0,3,0|Codice=1,@F,0,6,0|Importo=1,N,0,5,0|" &
-            "[RSE]|CommandRse=SE,SF|[RSE_SE]|Protected=N|Version=1|Info=Sezione|Sezione=DatiLibrettoVeicolo-ac2-UGUALE|" &
-            "[RSE_SF]|Protected=N|Version=1|Info=Sezione|Sezione=DatiLibrettoVeicolo-ac2-FILE|")
+            "[RSE]|CommandRse=SE,SF,SP,SQ|[RSE_SE]|Protected=N|Version=1|Info=Sezione|Sezione=DatiLibrettoVeicolo-ac2-UGUALE|" &
+            "[RSE_SF]|Protected=N|Version=1|Info=Sezione|Sezione=DatiLibrettoVeicolo-ac2-FILE|" &
+            "[RSE_SP]|Protected=Y|Version=1|Info=CRC,Sezione|CRC=1,I,0,3,0|Sezione=Misure-dec-FILE|" &
+            "[RSE_SQ]|Protected=Y|Version=1|Info=CRC,Sezione|CRC=1,I,0,3,0|Sezione=DatiLibrettoVeicolo-ac2-UGUALE,Misure-dec-FILE|")
         dev = New Device(Path.Combine(w.Root, "checkRs2.ini"), "CASSA", "001")
         dev.Values("GV") = {"120", "15122026"}
         dev.Values("GP") = {"ABC123", "42"}
@@ -124,6 +126,19 @@ Public Class RsDeviceTests
             Assert.Equal("error ERROR_ANSWER_RECEIVED", Result(Sub() con.SendCommand("SF", "[DatiLibrettoVeicolo]")))
             Assert.Equal(TTErrorClass.enErrorCode.ERR_MCTC_VALUE_FORMAT, con.FileErrorCode.Single().ErrorCode)
             Assert.Equal(RsErrorObject.enErrorType.FORMAT_ERROR, con.ListOfRsErrors.Single().ErrorType)
+
+            ' Protected: the section comes RC4-encrypted after the salt, and is checked once decrypted.
+            Dim key As String = RsUtility.CreateRC4Key()
+            con.ListOfRsDevice(0).RC4Key = key
+            station.Key = key
+            Assert.Matches("^answer [0-9A-F]{6}\|" & Text.RegularExpressions.Regex.Escape(section) & "\|[0-9A-F]{16}$", Result(Sub() con.SendCommand("SQ", section)))
+            MctcFiles.Save(Path.Combine(w.CheckDir, "Check_a.dec"), "[Misure]|Valore=1,N,0,5,2|")
+            Dim measure As String = "[Misure]" & vbCrLf & "Valore=2.50" & vbCrLf
+            station.Values("SP") = {measure}
+            Assert.Matches("^answer [0-9A-F]{6}\|" & Text.RegularExpressions.Regex.Escape(measure) & "\|[0-9A-F]{16}$", Result(Sub() con.SendCommand("SP", "[Misure]")))
+            station.Values("SP") = {measure.Replace("2.50", "2.5x")}
+            Assert.Equal("error ERROR_ANSWER_RECEIVED", Result(Sub() con.SendCommand("SP", "[Misure]")))
+            Assert.Equal(TTErrorClass.enErrorCode.ERR_MCTC_VALUE_FORMAT, con.FileErrorCode.Single().ErrorCode)
         Finally
             con.CloseComm()
             station.Close()
@@ -149,15 +164,22 @@ Public Class RsDeviceTests
         Dim secret As String = cipher.Encrypt(key, "ABC123")
         Assert.Equal("ABC123", cipher.Decrypt(key, String.Concat(secret.Select(Function(c) AscW(c).ToString("X2")))))
 
-        Dim rules As String = MctcFiles.Save(Path.Combine(w.CheckDir, "Check_rs.ac2"), "[Misure]|Valore=1,N,0,5,0|Firma=1,K,0,100,0|[ChecksumRSControl]|Firma=RS_SENZA_ESITO|")
+        ' With a TipoCollegamento entry the link digit must be the one ChecksumRSControl names.
+        Dim head As String = "[Misure]|Valore=12|TipoCollegamento=RS|Firma=".Replace("|", vbCrLf)
+        Dim rules As String = Nothing
         For Each link In {TTResult2File.Collegamento.RSSE, TTResult2File.Collegamento.RSCE}
+            rules = MctcFiles.Save(Path.Combine(w.CheckDir, "Check_rs.ac2"), "[Misure]|Valore=1,N,0,5,0|TipoCollegamento=1,F,0,20,0|Firma=1,K,0,100,0|[ChecksumRSControl]|Firma=" &
+                                   If(link = TTResult2File.Collegamento.RSSE, "RS SENZA ESITO", "RS CON ESITO") & "|")
             Dim sum As String = RsUtility.CreateChecksumRs(New String("A"c, 40), "12345", "01012020", "OMOL 1", link)
             Assert.Equal(CInt(link).ToString(), sum.Substring(41, 1))
-            Dim part As New TTPartialMCTCFile("[Misure]|Valore=12|Firma=".Replace("|", vbCrLf) & sum & vbCrLf, rules, w.MctcIni, w.Root)
+            Dim part As New TTPartialMCTCFile(head & sum & vbCrLf, rules, w.MctcIni, w.Root)
             part.ReadAndCheck()
             Assert.Empty(MctcFiles.Codes(part))
+            Dim other As New TTPartialMCTCFile(head & RsUtility.CreateChecksumRs(New String("A"c, 40), "12345", "01012020", "OMOL 1", If(link = TTResult2File.Collegamento.RSSE, TTResult2File.Collegamento.RSCE, TTResult2File.Collegamento.RSSE)) & vbCrLf, rules, w.MctcIni, w.Root)
+            other.ReadAndCheck()
+            Assert.Equal({TTErrorClass.enErrorCode.ERR_MCTC_CHECKSUM_PROTOCOL}, MctcFiles.Codes(other))
         Next
-        Dim zero As New TTPartialMCTCFile("[Misure]|Valore=12|Firma=".Replace("|", vbCrLf) & RsUtility.CreateChecksumRs(New String("A"c, 40), "12345", "01012020", "OMOL 1", TTResult2File.Collegamento.RSSE).Remove(41, 1).Insert(41, "0") & vbCrLf, rules, w.MctcIni, w.Root)
+        Dim zero As New TTPartialMCTCFile(head & RsUtility.CreateChecksumRs(New String("A"c, 40), "12345", "01012020", "OMOL 1", TTResult2File.Collegamento.RSSE).Remove(41, 1).Insert(41, "0") & vbCrLf, rules, w.MctcIni, w.Root)
         zero.ReadAndCheck()
         Assert.Equal({TTErrorClass.enErrorCode.ERR_MCTC_CHECKSUM_PROTOCOL}, MctcFiles.Codes(zero))
     End Sub

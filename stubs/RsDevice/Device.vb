@@ -5,7 +5,7 @@
 ' (CK: two hex digits of the low byte of the sum of the characters after STX) as the device of
 ' its type and address in a checkRs2.ini would: its values for the command, or, when it has none,
 ' for an MCTC section checked UGUALE the section it was sent. For a protected command it sends the salt (three
-' random bytes as hex), the "@" values RC4-encrypted with the salt and its key, and the CRC field:
+' random bytes as hex), the "@" values (an RSE device: its section) RC4-encrypted with the salt and its key, and the CRC field:
 ' the CRC-32 of the plain values joined, as eight hex digits, RC4-encrypted. A frame with a bad
 ' checksum or an unknown command gets NAK. Each entry of Faults spoils one answer, in turn: "nak",
 ' "cod <code>", "checksum", "crc", "frame" (no STX), "type", "address" or "command".
@@ -132,7 +132,9 @@ Public Class Device
         Dim rc4Key As String = New String(salt.Select(Function(b) ChrW(b)).ToArray()) & Key
         Dim answer As New List(Of String) From {String.Concat(salt.Select(Function(b) b.ToString("X2")))}
         For i As Integer = 0 To plain.Count - 1
-            answer.Add(If(spec(info(i + 1)).Split(","c)(1).StartsWith("@"), Rc4Hex(rc4Key, plain(i)), plain(i)))
+            ' A con-esito (RSE) device encrypts its section, the first field after the salt, as RsConEsito reads it.
+            Dim secret As Boolean = If(DeviceType = "RSE", i = 0, spec(info(i + 1)).Split(","c)(1).StartsWith("@"))
+            answer.Add(If(secret, Rc4Hex(rc4Key, plain(i)), plain(i)))
         Next
         answer.Add(Rc4Hex(rc4Key, Crc32(String.Concat(plain)).ToString("X8")))
         Return answer

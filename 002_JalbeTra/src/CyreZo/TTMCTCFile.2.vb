@@ -55,7 +55,7 @@ Namespace CyreZo
                     For idxOfF = 0 To OptionalEntryCollection.Length - 1
                         ' The optional list for a section is a single string, and an entry counts
                         ' as optional when its name occurs anywhere within that string.
-                        If OptionalEntryCollection(idxOfF).ContainsKey(SectionName) And (OptionalEntryCollection(idxOfF)(SectionName).Contains(myFileEntryList(idx))) Then
+                        If OptionalEntryCollection(idxOfF).ContainsKey(SectionName) AndAlso (OptionalEntryCollection(idxOfF)(SectionName).Contains(myFileEntryList(idx))) Then
                             found = True
                             Exit For
                         End If
@@ -99,7 +99,7 @@ Namespace CyreZo
             If myEntryList.Count > 0 AndAlso OptionalEntryCollection.Length > 0 Then
                 For idx = 0 To (myEntryList.Count - 1)
                     For idx2 = 0 To OptionalEntryCollection.Length - 1
-                        If OptionalEntryCollection(idx2).ContainsKey(SectionName) And (OptionalEntryCollection(idx2)(SectionName).Contains(myEntryList(idx))) Then
+                        If OptionalEntryCollection(idx2).ContainsKey(SectionName) AndAlso (OptionalEntryCollection(idx2)(SectionName).Contains(myEntryList(idx))) Then
                             myEntryList.RemoveAt(idx)
                             ' Step back so the entry that slid into the removed slot is examined
                             ' on the next pass.

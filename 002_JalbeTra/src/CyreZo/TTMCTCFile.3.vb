@@ -174,7 +174,7 @@ Namespace CyreZo
                             End If
                         Else
                             'Interi e decimali
-                            If Regex.Match(Value, RegexNumberValueStringWithoutDimension & (ValueDimension - NumDecimal - 1).ToString & "}" & RegexDecimalValueStringWithoutDimension & NumDecimal.ToString & "}$").Length = 0 Then
+                            If Regex.Match(Value, RegexNumberValueStringWithoutDimension & (ValueDimension - NumDecimal - 1).ToString & RegexDecimalValueStringWithoutDimension & NumDecimal.ToString & "}$").Length = 0 Then
                                 ' With decimals, one character of ValueDimension goes to the
                                 ' separator: dimension 6 with 2 decimals leaves at most 3 integer
                                 ' digits.
@@ -221,7 +221,7 @@ Namespace CyreZo
                             End If
                         Else
                             'Interi e decimali
-                            If Regex.Match(valP, RegexNumberValueStringWithoutDimension & (ValueDimension - 1 - NumDecimal - 1).ToString & "}" & RegexDecimalValueStringWithoutDimension & NumDecimal.ToString & "}$").Length = 0 Then
+                            If Regex.Match(valP, RegexNumberValueStringWithoutDimension & (ValueDimension - 1 - NumDecimal - 1).ToString & RegexDecimalValueStringWithoutDimension & NumDecimal.ToString & "}$").Length = 0 Then
                                 ' The sign and the separator each take one character: dimension 7
                                 ' with 2 decimals allows at most 3 integer digits.
                                 AddErrorToList(Sectionname, EntryName, Value, TTErrorClass.enErrorCode.ERR_MCTC_VALUE_FORMAT, TTErrorClass.enErrorType.WARNING_TYPE, ListCheckControls)

@@ -539,7 +539,7 @@ Namespace CyreZo
                             ' NumeroCostanti = 3 adds C1, C2 and C3 in that order. Ini errors or
                             ' warnings, a zero count or an unparsable count end the whole method,
                             ' and later items are skipped.
-                            NumeroCostanti = MctcIniFileObject.Item(StdSectName, NUMEROCOSTANTI)
+                            NumeroCostanti = MctcIniFileObject.Item(StdSectName, TTViewFileMCTC.NUMEROCOSTANTI)
                             If MctcIniFileObject.ContainsErrorsOrWarnings Then
                                 Exit Sub
                             End If

@@ -153,9 +153,9 @@ Namespace CyreZo
 
         ''' <summary>
         ''' Removes from MyListOfVehicles every copy of each non-empty plate that appears more than
-        ''' once. Returns only the first duplicate pair found, or Nothing when there are no
-        ''' duplicates. Plates are compared with case. Example: plates A,B,A gives the result [A(2),
-        ''' A(0)] and leaves the list as [B].
+        ''' once. Returns every copy removed, or Nothing when there are no duplicates. Plates are
+        ''' compared with case. Example: plates A,B,A gives the result [A(2), A(0)] and leaves the
+        ''' list as [B].
         ''' </summary>
         Public Function GetDoublePlates(ByRef MyListOfVehicles As TTListInfoVehicles) As TTListInfoVehicles
             Dim TTListOfDoublePlates As TTListInfoVehicles = Nothing
@@ -166,13 +166,12 @@ Namespace CyreZo
                     Dim TTListElementToRemove As New List(Of Integer)
                     For k As Integer = i - 1 To 0 Step -1
                         If String.Equals(MyListOfVehicles(i).Plate, MyListOfVehicles(k).Plate) Then
-                            ' Only the first pair is recorded. Later duplicates are still removed
-                            ' from the input but are not reported.
+                            ' Every copy removed is recorded, the plate's last copy first.
                             If TTListOfDoublePlates Is Nothing Then
                                 TTListOfDoublePlates = New TTListInfoVehicles
-                                TTListOfDoublePlates.Add(MyListOfVehicles(i))
-                                TTListOfDoublePlates.Add(MyListOfVehicles(k))
                             End If
+                            If TTListElementToRemove.Count = 0 Then TTListOfDoublePlates.Add(MyListOfVehicles(i))
+                            TTListOfDoublePlates.Add(MyListOfVehicles(k))
                             TTListElementToRemove.Add(k)
                         End If
                     Next
