@@ -78,6 +78,12 @@ Public Class DisplayTests
         Dim bmp As Bitmap = Paint(d)
         Assert.True(Count(bmp, Color.White) > 200)
         Assert.True(Count(bmp, Color.DimGray) > 1000)
+        ' Set after the size, the unit and its exponent draw as a new layout of that size draws them.
+        Run(Sub()
+                d.Width -= 1
+                d.Width += 1
+            End Sub)
+        Assert.Equal(Count(bmp, Color.White), Count(Paint(d), Color.White))
     End Sub
 
     <Fact>
@@ -151,6 +157,14 @@ Public Class DisplayTests
         Dim low As Integer = Count(Paint(tacho), Color.Red)
         Run(Sub() tacho.Value = "8")
         Assert.True(Count(Paint(tacho), Color.Red) > low * 2)
+        ' Past 80 % the ring goes on over the top: 95 % draws more of it than 85 %.
+        Run(Sub()
+                tacho.MaximumValue = "20"
+                tacho.Value = "17"
+            End Sub)
+        Dim at85 As Integer = Count(Paint(tacho), Color.Red)
+        Run(Sub() tacho.Value = "19")
+        Assert.True(Count(Paint(tacho), Color.Red) > at85)
     End Sub
 
     <Fact>
@@ -212,6 +226,7 @@ Public Class DisplayTests
                     form.Activate()
                     other.Focus()
                     Settle()
+                    Assert.True(Count(Capture(b), SyriZa.TTButtonForeColor) > 500)
                     Dim before As Integer = Count(Capture(b), Color.LightCyan)
                     b.Focus()
                     Settle()

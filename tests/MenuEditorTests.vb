@@ -58,7 +58,7 @@ Public Class MenuEditorTests
     <Fact>
     Public Sub L10_TilesStartTheirProgramOrOpenAMenuAndKeepTheChoice()
         Dim ini As String = Lines("menu.ini", "[Single]", "Info=SPX|Single|Item1", "ImgPath=", "Item1=SPX|Only|" & Script("only"),
-            "[Tools]", "Info=SPX|Tools|", "ImgPath=", "Item1=SPX|First|" & Script("first"), "Item2=SPX|Second|" & Script("second"), "Item3=SPX_USE|Notes")
+            "[Tools]", "Info=SPX|Tools|", "ImgPath=", "Item1=SPX_USE|Notes", "Item2=SPX|Second|" & Script("second"), "Item3=SPX_USE|Help")
         Dim cfg As New TTConfigurationFile(ini)
         cfg.ReadFromFile()
         ' The menu items load IMG/ok.ico from the working folder, the library's folder.
@@ -81,13 +81,14 @@ Public Class MenuEditorTests
                     tools.PerformClick()
                     Dim menu As ContextMenuStrip = tools.ContextMenuStrip
                     Assert.True(menu.Visible)
-                    Assert.Equal({"First", "Second", "Notes"}, menu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray())
+                    Assert.Equal({"Notes", "Second", "Help"}, menu.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray())
                     Shot(f, "L10-menu")
                     Choose(menu, 1)
                     Assert.Equal("only second", Ran())
                     Assert.Equal("SPX|Tools|Item2", cfg("Tools", "Info"))
+                    Choose(menu, 0)
                     Choose(menu, 2)
-                    Assert.Equal({"Notes"}, used.ToArray())
+                    Assert.Equal({"Notes", "Help"}, used.ToArray())
                     f.Close()
                 End Sub)
         Finally
@@ -265,7 +266,7 @@ Public Class MenuEditorTests
         Dim popup As Form = OpenOf("MsgWindow")
         Assert.NotNull(popup)
         Dim infos As Specialized.StringCollection = Run(Function() Part(Of Specialized.StringCollection)(popup, "Infos"))
-        Assert.Equal(New JalbeTra.ObroLor.RenvoNia(Path.Combine(bin, "MsgJalbeTra.ENG")).TranslateMessage("1300"), infos(0))
+        Assert.Equal("No vehicles found", infos(0))
         Run(Sub() popup.Close())
     End Sub
 End Class

@@ -57,6 +57,9 @@ Partial Public Class TTButton
 
         'Colore funzione Focus
         FocusColor = Color.LightCyan
+
+        ' Text colour, as TTButtonH has it: the key label takes it from the button.
+        ForeColor = ValsaTra.SyriZa.TTButtonForeColor
     End Sub
 
     ''' <summary>
@@ -136,8 +139,8 @@ Partial Public Class TTButton
 
 
     ''' <summary>
-    ''' Returns the stored field rather than the inherited colour. Until a value is set, it is
-    ''' Color.Empty.
+    ''' Returns the stored field rather than the inherited colour; the constructor sets it to
+    ''' SyriZa.TTButtonForeColor.
     ''' </summary>
     Public Overrides Property ForeColor() As Color
         Get

@@ -403,6 +403,10 @@ Namespace ValsaTra
                             BtnMenuItem = New TTMenuItem(s & TTButtonMenu.FIELD_SEPARATOR & ConfigurationFileVar(SecName, s), InfoDefaultEntry, MyTranslatorVar)
                             BtnMenu.Items.Add(BtnMenuItem)
                         End If
+                        ' Every item is heard, not only the last one assigned to BtnMenuItem (CloseMenu is
+                        ' shared, so its Handles clause hears them all).
+                        AddHandler BtnMenuItem.GotFocusOnButton, AddressOf BtnMenuItem_GotFocusOnButton
+                        AddHandler BtnMenuItem.ItemClicked, AddressOf BtnMenuItem_ItemClicked
                     End If
                 ElseIf s.StartsWith(TTButtonMenu.INFO) Then
                     ' Check the name of the default entry here
@@ -459,14 +463,14 @@ Namespace ValsaTra
             Me.ContextMenuStrip.Close()
         End Sub
 
-        Private Sub BtnMenuItem_GotFocusOnButton() Handles BtnMenuItem.GotFocusOnButton
+        Private Sub BtnMenuItem_GotFocusOnButton()
             Me.Focus()
         End Sub
 
         ''' <summary>
         ''' This relays an SPX_USE message to every listener of the shared UserItemClicked.
         ''' </summary>
-        Private Sub BtnMenuItem_ItemClicked(ByVal MessageID As String) Handles BtnMenuItem.ItemClicked
+        Private Sub BtnMenuItem_ItemClicked(ByVal MessageID As String)
             RaiseEvent UserItemClicked(MessageID)
         End Sub
 

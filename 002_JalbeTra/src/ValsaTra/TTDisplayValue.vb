@@ -252,6 +252,7 @@ Partial Public Class TTDisplayValue
         End Get
         Set(ByVal value As String)
             m_measureUnit = value
+            Me.RedrawControl()
             Me.Invalidate()
         End Set
     End Property
@@ -355,6 +356,7 @@ Partial Public Class TTDisplayValue
             ' Ignored while MeasureUnitHasExponent is False.
             If Not m_measureUnitHasExponent Then Exit Property
             m_MeasureUnitExponent = value
+            Me.RedrawControl()
             Me.Invalidate()
         End Set
     End Property
@@ -367,6 +369,7 @@ Partial Public Class TTDisplayValue
         Set(ByVal value As String)
             If Not m_measureUnitHasExponent Then Exit Property
             m_MeasureUnitFoot = value
+            Me.RedrawControl()
             Me.Invalidate()
         End Set
     End Property

@@ -393,13 +393,11 @@ Public Class TTTachoMeterDisplay
             e.Graphics.TranslateTransform(XPos + vCenter, YPos + vCenter)
             e.Graphics.RotateTransform(a)
             If (a >= 0 And a <= AngMin) OrElse (a >= AngMax And a <= 360) Then
-                Dim mTmp As Double = -1
-                If CurrentAngleForValue >= LenhOfArc Then
-                    mTmp = CurrentAngleForValue - LenhOfArc
-                End If
-                ' Filling starts at AngMax and runs clockwise. The segments from 0 to AngMin are
-                ' coloured only once the value angle reaches the whole arc.
-                If (mTmp >= 0 AndAlso a <= AngMin) OrElse (a >= AngMax AndAlso a < (CurrentAngleForValue + AngMax)) Then
+                ' What is left of the value's angle once the arc has passed 360 degrees.
+                Dim mTmp As Double = CurrentAngleForValue - (360 - AngMax)
+                ' Filling starts at AngMax and runs clockwise, then goes on from 0 towards AngMin
+                ' up to the value's angle.
+                If (a <= AngMin AndAlso a < mTmp) OrElse (a >= AngMax AndAlso a < (CurrentAngleForValue + AngMax)) Then
                     ' For a 300-pixel height, vCenter is 150, so each segment starts 100 px from
                     ' the centre, is 25 px long and 12.5 px thick.
                     e.Graphics.FillRectangle(New System.Drawing.SolidBrush(GraphColor), vCenter / 1.5!, -vCenter / 12!, vCenter / 6!, vCenter / 12!)
