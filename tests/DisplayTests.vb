@@ -44,7 +44,7 @@ Public Class DisplayTests
                    End Function)
     End Function
 
-    Private Shared Function Capture(c As Control) As Bitmap
+    Friend Shared Function Capture(c As Control) As Bitmap
         Dim bmp As New Bitmap(c.Width, c.Height)
         Using g As Graphics = Graphics.FromImage(bmp)
             g.CopyFromScreen(c.PointToScreen(Point.Empty), Point.Empty, c.Size)
@@ -60,7 +60,7 @@ Public Class DisplayTests
     End Sub
 
     ''' <summary>How many pixels of the bitmap are close to the colour.</summary>
-    Private Shared Function Count(bmp As Bitmap, color As Color) As Integer
+    Friend Shared Function Count(bmp As Bitmap, color As Color) As Integer
         Dim n As Integer
         For x = 0 To bmp.Width - 1
             For y = 0 To bmp.Height - 1

@@ -1,11 +1,10 @@
-Imports System.Drawing
 Imports ACAsaHost
 
 ''' <summary>
 ''' "start &lt;folder&gt;": starts ACAsaHost there through its own Main, as the program starts, and
-''' plays its user: closes the warning of a missing service file ("warning"), prints how many light
-''' pixels each caption of the shown main window has ("captions N N"), presses X and answers Yes. The
-''' exit code is the program's.
+''' plays its user: closes the warning of a missing service file ("warning"), prints how many pixels
+''' of its text colour each caption of the shown main window has ("captions N N"), presses X and
+''' answers Yes. The exit code is the program's.
 ''' </summary>
 Public Module Program
     Public Function Main(args As String()) As Integer
@@ -26,7 +25,7 @@ Public Module Program
                                   ElseIf host IsNot Nothing Then
                                       seen += 1
                                       If seen <> 3 Then Exit Sub
-                                      Console.WriteLine("captions " & Light(host.Label1) & " " & Light(host.Label2))
+                                      Console.WriteLine("captions " & Text(host.Label1) & " " & Text(host.Label2))
                                       host.BeginInvoke(Sub() host.btnESC.PerformClick())
                                   End If
                               End Sub
@@ -34,20 +33,8 @@ Public Module Program
         Return 0
     End Function
 
-    ''' <summary>How many pixels of the control on the screen are light (its caption's text).</summary>
-    Private Function Light(c As Control) As Integer
-        Dim n As Integer
-        Using bmp As New Bitmap(c.Width, c.Height)
-            Using g As Graphics = Graphics.FromImage(bmp)
-                g.CopyFromScreen(c.PointToScreen(Point.Empty), Point.Empty, c.Size)
-            End Using
-            For x = 0 To bmp.Width - 1
-                For y = 0 To bmp.Height - 1
-                    Dim p As Color = bmp.GetPixel(x, y)
-                    If Math.Min(p.R, Math.Min(p.G, p.B)) > 200 Then n += 1
-                Next
-            Next
-        End Using
-        Return n
+    ''' <summary>How many pixels of the control on the screen have its text colour.</summary>
+    Private Function Text(c As Control) As Integer
+        Return DisplayTests.Count(DisplayTests.Capture(c), c.ForeColor)
     End Function
 End Module
