@@ -157,11 +157,15 @@ Public Class MctcTwinTests
         Assert.Empty(MctcFiles.Codes(back))
 
         ' A type-Q entry lists the constants C1..Cn of its mctc.ini section.
-        MctcFiles.Save(w.MctcIni, "[IdentificazioneProtocollo]|Data=01012020|[Colori]|NumeroCostanti=2|C1=BIANCO|C2=BLU|")
+        MctcFiles.Save(w.MctcIni, "[IdentificazioneProtocollo]|Data=01012020|[Colori]|NumeroCostanti=2|C1=BIANCO|C2=ROSSO|")
         Dim checks As String = Path.Combine(w.CheckDir, "Check_a.ac2")
         File.WriteAllText(checks, File.ReadAllText(checks).Replace("Colore=0,P,", "Colore=0,Q,") & "[PredefinedMCTCValues]" & vbCrLf & "Colore=Colori" & vbCrLf)
         Dim q As New TTViewFileMCTC(ac2, w.CheckDir, w.MctcIni, TTVehicle.enVehicleType.LIGHT_VEHICLE)
         q.CreateDataEntry("Colore")
-        Assert.Equal({"BIANCO", "BLU"}, q.ListPredefinedValues.Cast(Of String).ToArray())
+        Assert.Equal({"BIANCO", "ROSSO"}, q.ListPredefinedValues.Cast(Of String).ToArray())
+        ' Its check of ROSSO, stored above, closed mctc.ini; a new value is checked against it again.
+        Assert.True(q.VerifyNewValue("BIANCO"))
+        Assert.False(q.VerifyNewValue("BLU"))
+        Assert.Equal({TTErrorClass.enErrorCode.ERR_MCTC_VALUE_FORMAT}, MctcFiles.Codes(q.FileErrorsList))
     End Sub
 End Class

@@ -375,6 +375,12 @@ Namespace CyreZo
 
                         'Controlli sui valori predefiniti relativi al mctc (modifica dal prolo 2.4)
                         '-------------------------------------------------------------------------
+                        ' The file's own check closes mctc.ini when it ends, so a later value is
+                        ' checked against it read again, as that check does.
+                        If FileMCTCVar IsNot Nothing AndAlso FileMCTCVar.isUnsedFile Then
+                            FileMCTCVar = New TTConfigurationFile(FileMCTCNameVar)
+                            FileMCTCVar.ReadFromFile()
+                        End If
                         If FileMCTCVar Is Nothing Then
                             ' This runs before the empty-value test, so without FileMCTCVar even a
                             ' bare "#" is reported.
