@@ -667,19 +667,20 @@ Path.GetFileName(FileName).Substring(0, 2) & "9" & Path.GetFileName(FileName).Su
 
 
         ''' <summary>
-        ''' Seleziona il tipo di file ovvero PR1, PR2, AC1 e AC2.
-        ''' </summary>
-        ''' <param name="FileName"></param>
-        ''' <remarks></remarks>
-        ''' <summary>
         ''' The twin's name with this extension: the lower-case one this code writes when it
         ''' exists, else the upper-case one a workshop hands in.
         ''' </summary>
         Friend Shared Function TwinName(ByVal FileName As String, ByVal Extension As String) As String
-            If File.Exists(Path.ChangeExtension(FileName, Extension.ToLower())) Then Return Path.ChangeExtension(FileName, Extension.ToLower())
+            Dim LowerName As String = Path.ChangeExtension(FileName, Extension.ToLower())
+            If File.Exists(LowerName) Then Return LowerName
             Return Path.ChangeExtension(FileName, Extension.ToUpper())
         End Function
 
+        ''' <summary>
+        ''' Seleziona il tipo di file ovvero PR1, PR2, AC1 e AC2.
+        ''' </summary>
+        ''' <param name="FileName"></param>
+        ''' <remarks></remarks>
         Private Sub SelectRigthFileType(ByVal FileName As String)
             ' The extension is compared case-insensitively. Any other extension leaves the type
             ' NONE, so no file object is created and members fall through to their defaults (empty

@@ -5,10 +5,6 @@ Namespace ValsaTra
     ''' </summary>
     Public Delegate Sub SelectedTabPageChangeEventHandler(ByVal sender As Object, ByVal e As TabPageChangeEventArgs)
 
-End Namespace
-
-Namespace ValsaTra
-
     ''' <summary>
     ''' Arguments of a tab-page change. Nothing raises that event yet, so it carries no data.
     ''' </summary>
