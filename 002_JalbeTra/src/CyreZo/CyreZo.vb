@@ -363,6 +363,7 @@ Namespace CyreZo
       End If
 
       'Parse, load in memory and populate the collection.
+      MyBase.Clear()
       ReadAndCheckFile(isCheckNecessary)
       ' Only ERROR_TYPE or WARNING_TYPE entries stop here. A file that raised only temporary
       ' errors during parsing is still registered in FilesInMemory.
@@ -534,10 +535,10 @@ Namespace CyreZo
           End If
         End Try
         Dim startIndex As Integer = NewReadToEnd.IndexOf(SpecialSection)
-        ' IndexOf of an empty string returns 0. With no SpecialEntry, startIndex2 is 0 and the
-        ' condition below is always true.
+        ' IndexOf of an empty string returns 0. With no SpecialEntry, the condition below tests
+        ' startIndex alone.
         Dim startIndex2 As Integer = NewReadToEnd.IndexOf(SpecialEntry)
-        If startIndex = -1 Or startIndex2 <= startIndex Then
+        If startIndex = -1 Or (SpecialEntry.Length > 0 AndAlso startIndex2 <= startIndex) Then
           Dim InsertAtTheTopOfTheFile As New StringBuilder(String.Empty)
           InsertAtTheTopOfTheFile.Append("[")
           InsertAtTheTopOfTheFile.Append(SpecialSection)
@@ -826,9 +827,11 @@ Namespace CyreZo
         CurrentEntry = String.Empty
         If TypeFile = enTypeFile.MCTC Then
           ' The pattern is anchored at both ends, so its match is either the whole line or empty.
-          ' A line that is not a section token with surrounding text goes on to the space check.
+          ' A line that is not a section token with surrounding text, or that is an entry line,
+          ' goes on to the space check.
           If Not (RegexMCTCSectionSub.Match(WholeFileStringArray(LoopLine)).Length = _
-                  WholeFileStringArray(LoopLine).Length) Then
+                  WholeFileStringArray(LoopLine).Length) OrElse _
+             RegexEntryValue.IsMatch(WholeFileStringArray(LoopLine)) Then
             If Not AreSpacesPermittedVar Then
               If Not String.Equals(WholeFileStringArray(LoopLine), _
                                    WholeFileStringArray(LoopLine).Trim) Then
@@ -847,7 +850,8 @@ Namespace CyreZo
             Dim LastIDPosSQ As Integer = WholeFileStringArray(LoopLine).LastIndexOf("["c, _
                                            WholeFileStringArray(LoopLine).IndexOf("]"c))
             Dim FirstIDPosSQ As Integer = WholeFileStringArray(LoopLine).IndexOf("]"c)
-            Dim CorrectString As String = WholeFileStringArray(LoopLine) _
+            Dim CorrectString As String = WholeFileStringArray(LoopLine)
+            If LastIDPosSQ <> -1 Then CorrectString = WholeFileStringArray(LoopLine) _
                .Substring(LastIDPosSQ, _
                           (FirstIDPosSQ - LastIDPosSQ) + 1)
             'Checks that the whole string is not reduced [...]
