@@ -355,7 +355,7 @@ Public MustInherit Class TTAccPre2File : Inherits TTAccPreFile
 
                 If IsAllIstValid Then
 
-                    ReDim DictList(DictList.Length)
+                    ReDim Preserve DictList(DictList.Length)
                     DictList(DictList.Length - 1) = New Dictionary(Of String, String)
 
                     Dim StrEnumerator As Specialized.StringEnumerator = TTCommonAccPre.FileCompareAccAc2.Item(KeyName).GetEnumerator()
