@@ -173,7 +173,7 @@ Namespace CyreZo
 		End If
 
 		If (Not IO.Path.HasExtension(Me.FullPath_CheckFile)) Then
-			Me.AddErrorToList(TTErrorClass.enErrorCode.ERR_FILE_CHECK_NAME, TTErrorClass.enErrorType.ERROR_TYPE, IO.Path.GetFullPath(Me.CheckFile.FileName))
+			Me.AddErrorToList(TTErrorClass.enErrorCode.ERR_FILE_CHECK_NAME, TTErrorClass.enErrorType.ERROR_TYPE, IO.Path.GetFullPath(Me.FullPath_CheckFile))
 			Return
 		End If
 
@@ -185,12 +185,14 @@ Namespace CyreZo
 			If (Me.CheckFile.ContainsErrorsOrWarnings) Then
 				' Only the first error of the check file is passed on.
 				Me.AddErrorToList(Me.CheckFile.ErrorsList.Item(0).SectionName, Me.CheckFile.ErrorsList.Item(0).EntryName, Me.CheckFile.ErrorsList.Item(0).NumberLine, TTErrorClass.enErrorCode.ERR_CHECK_FILE, TTErrorClass.enErrorType.ERROR_TYPE, IO.Path.GetFullPath(Me.CheckFile.FileName))
+				Me.CheckFile.CloseFile()
 				Return
 			End If
 
 			Me.CheckFile.ReadFromFile()
 			If (Me.CheckFile.ContainsErrorsOrWarnings) Then
 				Me.AddErrorToList(Me.CheckFile.ErrorsList.Item(0).SectionName, Me.CheckFile.ErrorsList.Item(0).EntryName, Me.CheckFile.ErrorsList.Item(0).NumberLine, TTErrorClass.enErrorCode.ERR_CHECK_FILE, TTErrorClass.enErrorType.ERROR_TYPE, IO.Path.GetFullPath(Me.CheckFile.FileName))
+				Me.CheckFile.CloseFile()
 				Return
 			End If
 		ElseIf (Me.MCTCType = enAccPreMCTCType.ACC_MCTC_1 Or Me.MCTCType = enAccPreMCTCType.PRE_MCTC_1) Then
@@ -315,6 +317,7 @@ Namespace CyreZo
                 Next
             End If
         End If
+        ChkFile.CloseFile()
 
         ' Today's date as ddMMyyyy (eight digits) is written only when the booking has
         ' DataAccettazione and the copied value is empty.
@@ -326,9 +329,10 @@ Namespace CyreZo
             If (ResultFile.Item(Me.VIS_IDENTIFICAZIONEVEICOLO).Contains(Me.ORAINIZIOCONTROLLI)) Then
                 If OraInizioControlliValue.Equals(String.Empty) Then
                     ' HHmmss with leading zeros. Example: 9:05:07 gives "090507".
-                    Dim tmp As String = Now.Hour.ToString("00")
-                    tmp += Now.Minute.ToString("00")
-                    tmp += Now.Second.ToString("00")
+                    Dim CurrentTime As Date = Now
+                    Dim tmp As String = CurrentTime.Hour.ToString("00")
+                    tmp += CurrentTime.Minute.ToString("00")
+                    tmp += CurrentTime.Second.ToString("00")
 
                     OraInizioControlliValue = tmp
                 End If
