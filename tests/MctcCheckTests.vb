@@ -64,7 +64,8 @@ Public Class MctcCheckTests
             {sum.Substring(0, 172) & "x2345", Code.ERR_MCTC_CHECKSUM_ID},
             {sum.Substring(0, 177) & "32132020", Code.ERR_MCTC_CHECKSUM_KEYDATE},
             {sum.Substring(0, 185) & "2" & sum.Substring(186), Code.ERR_MCTC_CHECKSUM_PROTOCOL},
-            {sum.Substring(0, 186), Code.ERR_MCTC_CHECKSUM_HOMOL}}
+            {sum.Substring(0, 186), Code.ERR_MCTC_CHECKSUM_HOMOL},
+            {sum.Substring(172), Code.ERR_MCTC_VALUE_FORMAT}}
         For Each c In cases
             File.WriteAllText(Path.Combine(w.Root, MctcFiles.Stem & ".AC2"), signed.Replace(sum, c.Key))
             Assert.Equal({c.Value}, MctcFiles.Codes(Utilities.IsFileAccAc2Ok(Path.Combine(w.Root, MctcFiles.Stem & ".AC2"), w.CheckDir, w.MctcIni)))

@@ -682,9 +682,13 @@ Namespace CyreZo
                                 ' Layout of a LAST checksum value: characters 0-171 are the key
                                 ' body, 172-176 the 5-digit key id, 177-184 the 8-character key
                                 ' date, 185 the protocol digit, and 186 onward the homologation. A
-                                ' shorter value leaves Stringa empty, so the id is then read from
-                                ' offset 0.
-                                If Value.Length >= 172 Then Stringa = Value.Substring(0, 172)
+                                ' shorter value has no complete body and is rejected.
+                                If Value.Length >= 172 Then
+                                    Stringa = Value.Substring(0, 172)
+                                Else
+                                    AddErrorToList(Sectionname, EntryName, Value, TTErrorClass.enErrorCode.ERR_MCTC_VALUE_FORMAT, TTErrorClass.enErrorType.WARNING_TYPE, ListCheckControls)
+                                    Return False
+                                End If
 
                                 'set a valore non valido per controllare se attribuisce una volta il tipo di collegamento
                                 'dalla chiave associata a TIPOCOLLEGAMENTO
@@ -715,7 +719,12 @@ Namespace CyreZo
                             Case Else
                                 ' Other positions use a 28-character body: 0-27 body, 28-32 key
                                 ' id, 33-40 date, 41 protocol, and 42 onward homologation.
-                                If Value.Length >= 28 Then Stringa = Value.Substring(0, 28)
+                                If Value.Length >= 28 Then
+                                    Stringa = Value.Substring(0, 28)
+                                Else
+                                    AddErrorToList(Sectionname, EntryName, Value, TTErrorClass.enErrorCode.ERR_MCTC_VALUE_FORMAT, TTErrorClass.enErrorType.WARNING_TYPE, ListCheckControls)
+                                    Return False
+                                End If
 
                                 'valore 999 tanto rimarrà lo stesso perchè il controllo con RS_SEN_ESITO e RS_CON_ESITO prende il 
                                 'valore direttamente dal file checkfile.ini riporta il valore atteso senza richiamare nessuna chiave
@@ -749,8 +758,7 @@ Namespace CyreZo
                         'Controllo dei primi caratteri
                         Dim pattern As String = "^[a-zA-Z0-9=+/]{" & Stringa.Length & "}$"
                         ' The quantifier equals Stringa's own length, so the whole body must
-                        ' consist of letters, digits, '=', '+' and '/'. An empty Stringa gives
-                        ' "{0}" and passes.
+                        ' consist of letters, digits, '=', '+' and '/'.
                         If Not Regex.Match(Stringa, pattern).Length = Stringa.Length Then
                             AddErrorToList(Sectionname, EntryName, Value, TTErrorClass.enErrorCode.ERR_MCTC_VALUE_FORMAT, TTErrorClass.enErrorType.WARNING_TYPE, ListCheckControls)
                             Return False
@@ -793,9 +801,9 @@ Namespace CyreZo
 
                             Dim check As Boolean = True
 
-                            ' An empty Prot makes Chars(0) throw, and the outer Catch then reports
-                            ' EXCEPTION_SOURCE_CODE instead of ERR_MCTC_CHECKSUM_PROTOCOL.
-                            If Char.IsDigit(Prot.Chars(0)) Then
+                            ' An empty Prot is treated as a non-digit and reported as
+                            ' ERR_MCTC_CHECKSUM_PROTOCOL.
+                            If Prot.Length > 0 AndAlso Char.IsDigit(Prot.Chars(0)) Then
                                 ' Protocol 0 is never accepted. Without a TIPOCOLLEGAMENTO entry
                                 ' any digit from 1 to 4 passes; with one, the digit must equal
                                 ' TipCollInVar. Outside LAST, the value derived from
