@@ -31,11 +31,11 @@ Namespace CyreZo
             If CheckValues.Count = 1 Then
                 Check = CType(CheckValues.Item(0), strSpecialCheckValues)
             ElseIf SignalNameCheckValues.Count = 1 Then
-                Check = CType(CheckValues.Item(0), strSpecialCheckValues)
+                Check = CType(SignalNameCheckValues.Item(0), strSpecialCheckValues)
                 Check.SectionName = SectionName
                 Check.EntryName = EntryName
             ElseIf TableOptionsCheckValues.Count = 1 Then
-                Check = CType(CheckValues.Item(0), strSpecialCheckValues)
+                Check = CType(TableOptionsCheckValues.Item(0), strSpecialCheckValues)
                 Check.SectionName = SectionName
                 Check.EntryName = EntryName
             Else
@@ -124,6 +124,9 @@ Namespace CyreZo
                     'Search if the Key is in Default file
                     If CheckItem(0).Length <> 0 Then
                         TargetFile = CType(ListCheckFileList.Item(CheckItem(0)), TTMCTCFile)
+                        If TargetFile Is Nothing Then
+                            Return False
+                        End If
 
                         If TargetFile.ContainsKey(CheckItem(1)) AndAlso TargetFile.Item(CheckItem(1)).Contains(CheckItem(2)) Then
                             TargetValue = TargetFile.Item(CheckItem(1), CheckItem(2))
