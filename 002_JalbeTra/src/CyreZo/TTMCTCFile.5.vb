@@ -53,7 +53,8 @@ Partial Public Class TTMCTCFile
                 For j = 0 To allSectionsColl.Count - 1
                     ' A leading '*' selects sections whose name ends with the rest of the pattern.
                     ' The test uses the position where the pattern first occurs in the name.
-                    If allSectionsColl(j).IndexOf(targetSections(i)) + targetSections(i).Length = allSectionsColl(j).Length Then
+                    If allSectionsColl(j).IndexOf(targetSections(i)) <> -1 AndAlso _
+                       allSectionsColl(j).IndexOf(targetSections(i)) + targetSections(i).Length = allSectionsColl(j).Length Then
                         targetSectionsColl.Add(allSectionsColl(j))
                     End If
                 Next j
@@ -343,19 +344,19 @@ Partial Public Class TTMCTCFile
 
                             Case MAGGIORE_TODAY
                                 If Not targetValueS.Length = 0 Then
-                                    Dim DayS As String = targetValueS.Substring(0, 2)
-                                    Dim MonthS As String = targetValueS.Substring(2, 2)
-                                    ' In this form "00" as day or month stands for the first day
-                                    ' or first month. "00" followed by a month and year means the
-                                    ' first of that month.
-                                    If DayS = "00" Then
-                                        DayS = "01"
-                                    End If
-                                    If MonthS = "00" Then
-                                        MonthS = "01"
-                                    End If
-                                    Dim dtcScadenza As DateTime
                                     Try
+                                        Dim DayS As String = targetValueS.Substring(0, 2)
+                                        Dim MonthS As String = targetValueS.Substring(2, 2)
+                                        ' In this form "00" as day or month stands for the first
+                                        ' day or first month. "00" followed by a month and year
+                                        ' means the first of that month.
+                                        If DayS = "00" Then
+                                            DayS = "01"
+                                        End If
+                                        If MonthS = "00" Then
+                                            MonthS = "01"
+                                        End If
+                                        Dim dtcScadenza As DateTime
                                         dtcScadenza = New Date(Convert.ToInt32(targetValueS.Substring(4, 4)), Convert.ToInt32(MonthS), _
                                                                Convert.ToInt32(DayS))
                                         ' The date must be strictly after today. A value equal to
@@ -378,16 +379,16 @@ Partial Public Class TTMCTCFile
 
                             Case MAGGIORE_UGUALE_TODAY
                                 If Not targetValueS.Length = 0 Then
-                                    Dim DayS As String = targetValueS.Substring(0, 2)
-                                    Dim MonthS As String = targetValueS.Substring(2, 2)
-                                    If DayS = "00" Then
-                                        DayS = "01"
-                                    End If
-                                    If MonthS = "00" Then
-                                        MonthS = "01"
-                                    End If
-                                    Dim dtcScadenza As DateTime
                                     Try
+                                        Dim DayS As String = targetValueS.Substring(0, 2)
+                                        Dim MonthS As String = targetValueS.Substring(2, 2)
+                                        If DayS = "00" Then
+                                            DayS = "01"
+                                        End If
+                                        If MonthS = "00" Then
+                                            MonthS = "01"
+                                        End If
+                                        Dim dtcScadenza As DateTime
                                         dtcScadenza = New Date(Convert.ToInt32(targetValueS.Substring(4, 4)), _
                                                                Convert.ToInt32(MonthS), _
                                                                Convert.ToInt32(DayS))
@@ -461,16 +462,16 @@ Partial Public Class TTMCTCFile
 
                             Case MINORE_TODAY
                                 If Not targetValueS.Length = 0 Then
-                                    Dim DayS As String = targetValueS.Substring(0, 2)
-                                    Dim MonthS As String = targetValueS.Substring(2, 2)
-                                    If DayS = "00" Then
-                                        DayS = "01"
-                                    End If
-                                    If MonthS = "00" Then
-                                        MonthS = "01"
-                                    End If
-                                    Dim dtcScadenza As DateTime
                                     Try
+                                        Dim DayS As String = targetValueS.Substring(0, 2)
+                                        Dim MonthS As String = targetValueS.Substring(2, 2)
+                                        If DayS = "00" Then
+                                            DayS = "01"
+                                        End If
+                                        If MonthS = "00" Then
+                                            MonthS = "01"
+                                        End If
+                                        Dim dtcScadenza As DateTime
                                         dtcScadenza = New Date(Convert.ToInt32(targetValueS.Substring(4, 4)), Convert.ToInt32(MonthS), _
                                                                Convert.ToInt32(DayS))
                                         ' The date must be strictly before today. Today or any
@@ -490,16 +491,16 @@ Partial Public Class TTMCTCFile
 
                             Case MINORE_UGUALE_TODAY
                                 If Not targetValueS.Length = 0 Then
-                                    Dim DayS As String = targetValueS.Substring(0, 2)
-                                    Dim MonthS As String = targetValueS.Substring(2, 2)
-                                    If DayS = "00" Then
-                                        DayS = "01"
-                                    End If
-                                    If MonthS = "00" Then
-                                        MonthS = "01"
-                                    End If
-                                    Dim dtcScadenza As DateTime
                                     Try
+                                        Dim DayS As String = targetValueS.Substring(0, 2)
+                                        Dim MonthS As String = targetValueS.Substring(2, 2)
+                                        If DayS = "00" Then
+                                            DayS = "01"
+                                        End If
+                                        If MonthS = "00" Then
+                                            MonthS = "01"
+                                        End If
+                                        Dim dtcScadenza As DateTime
                                         dtcScadenza = New Date(Convert.ToInt32(targetValueS.Substring(4, 4)), Convert.ToInt32(MonthS), _
                                                                Convert.ToInt32(DayS))
 
@@ -522,11 +523,11 @@ Partial Public Class TTMCTCFile
                                     ' The value here is a time of day as hours, minutes and
                                     ' seconds, placed on today's date. The warning is given when
                                     ' that time is still ahead of the current time.
-                                    Dim oraS As String = targetValueS.Substring(0, 2)
-                                    Dim minutiS As String = targetValueS.Substring(2, 2)
-                                    Dim secondetiS As String = targetValueS.Substring(4, 2)
-                                    Dim dtcScadenza As DateTime
                                     Try
+                                        Dim oraS As String = targetValueS.Substring(0, 2)
+                                        Dim minutiS As String = targetValueS.Substring(2, 2)
+                                        Dim secondetiS As String = targetValueS.Substring(4, 2)
+                                        Dim dtcScadenza As DateTime
                                         dtcScadenza = New Date(Now.Year, _
                                                                Now.Month, _
                                                                Now.Day, _
@@ -624,7 +625,11 @@ Partial Public Class TTMCTCFile
                                 If lenSubstring > targetValueS.Length - startSubstring Then
                                     lenSubstring = targetValueS.Length - startSubstring
                                 End If
-                                targetValueS = targetValueS.Substring(startSubstring, lenSubstring)
+                                If startSubstring > targetValueS.Length Then
+                                    targetValueS = String.Empty
+                                Else
+                                    targetValueS = targetValueS.Substring(startSubstring, lenSubstring)
+                                End If
                                 ' caso in substring ci sia' secondo blocco di tipo $(exp)<check>
                                 If Checks.Length > 4 Then
                                     specCheck = CStr(Checks(4))
