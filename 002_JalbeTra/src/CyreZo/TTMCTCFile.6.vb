@@ -101,11 +101,11 @@ Namespace CyreZo
 
             ' Each value is "[file,section,entry,type]". The brackets are cut off by position, not
             ' by checking which characters they are.
+            isOKToken = True
             For i = 0 To values.Length - 1
 
                 'elimina le prime e le ultime parentesi quadre
                 values(i) = values(i).Substring(1, values(i).Length - 2)
-                isOKToken = True
 
                 symbolsList = values(i).Split(","c)
 
@@ -294,6 +294,9 @@ Namespace CyreZo
             End Select
 
             checkToken.SectionName = String.Empty
+            If typeValue.Length = 0 Then
+                Return False
+            End If
             checkToken.TypeValue = typeValue(0)
 
             ' The decimal places shown come from the last token parsed, because
@@ -303,7 +306,11 @@ Namespace CyreZo
             checkToken.Value = value.ToString("N", nfi)
 
 
-            checkToken.OperationValue = rigthEqualSymbols(1)
+            If rigthEqualSymbols.Length > 1 Then
+                checkToken.OperationValue = rigthEqualSymbols(1)
+            Else
+                checkToken.OperationValue = String.Empty
+            End If
             ListCheck.Add(checkToken)
 
             Return True
@@ -380,7 +387,7 @@ Namespace CyreZo
                     ' value, and OperationSymbol is not assigned.
                     If areChecksForResult And tokenExpr.Length = 1 Then
                         checkToken.OperationValue = String.Empty
-                    Else
+                    ElseIf tokenExpr.Length > 1 Then
                         If String.Equals(tokenExpr(1), VUOTO) Then
                             ' VUOTO, MANUALE and STRUMENTALE take no value, so only two bracket
                             ' groups are expected.
@@ -430,9 +437,9 @@ Namespace CyreZo
 
                             checkToken.SectionName = tokenExprExpr(1)
                             checkToken.EntryName = tokenExprExpr(2)
-                            ' The type must be a single character; a longer one rejects the
-                            ' condition.
-                            If tokenExprExpr(3).Length > 1 Then
+                            ' The type must be a single character; a longer or empty one rejects
+                            ' the condition.
+                            If tokenExprExpr(3).Length <> 1 Then
                                 isOKToken = False
                             Else
                                 checkToken.TypeValue = tokenExprExpr(3)(0)
