@@ -54,6 +54,7 @@ Namespace CyreZo
                     ' by AC2.
                     AddErrorToList(Path.GetFileNameWithoutExtension(Me.FileName) & Me.AC2, String.Empty, String.Empty, _
                                    TTErrorClass.enErrorCode.ERR_EXTERNALFILE_NOTFOUND, TTErrorClass.enErrorType.ERROR_TYPE)
+                    Return
                 End If
 
                 ' se categoria è L1e , L3e ,L4e ha automaticamente assecon1ruota == true
@@ -117,7 +118,7 @@ Namespace CyreZo
                         FileAct2 = CType(ListCheckFileList.Item(StructCheckValuesStar.ExternFileNameExtension), TTMCTCFile)
                         If FileAct2 Is Nothing Then
                             ParameterFound = False
-                            AddErrorToList(Path.GetFileNameWithoutExtension(Me.FileName) & structCheckValues.ExternFileNameExtension, String.Empty, String.Empty, _
+                            AddErrorToList(Path.GetFileNameWithoutExtension(Me.FileName) & StructCheckValuesStar.ExternFileNameExtension, String.Empty, String.Empty, _
                                            TTErrorClass.enErrorCode.ERR_EXTERNALFILE_NOTFOUND, TTErrorClass.enErrorType.ERROR_TYPE)
                         End If
                     Else
@@ -160,7 +161,9 @@ Namespace CyreZo
                             End If
                         End If
                         Dim idxSeg As Integer
+                        Dim EntryPatternStar As String = StructCheckValuesStar.EntryName
                         For idxSeg = 0 To ListSegnalin.Count - 1
+                            StructCheckValuesStar.EntryName = EntryPatternStar
                             ' Every matched section starts from the same condition template, so
                             ' collected matches differ only in SectionName, EntryName and Value.
                             ResultStar = StructCheckValuesStar
@@ -244,7 +247,7 @@ Namespace CyreZo
                         FileAct2 = CType(ListCheckFileList.Item(StructCheckValuesI.ExternFileNameExtension), TTMCTCFile)
                         If FileAct2 Is Nothing Then
                             ParameterFound = False
-                            AddErrorToList(Path.GetFileNameWithoutExtension(Me.FileName) & structCheckValues.ExternFileNameExtension, String.Empty, String.Empty, _
+                            AddErrorToList(Path.GetFileNameWithoutExtension(Me.FileName) & StructCheckValuesI.ExternFileNameExtension, String.Empty, String.Empty, _
                                            TTErrorClass.enErrorCode.ERR_EXTERNALFILE_NOTFOUND, TTErrorClass.enErrorType.ERROR_TYPE)
                         End If
                     Else
