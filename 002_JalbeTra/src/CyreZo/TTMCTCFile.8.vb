@@ -412,11 +412,10 @@ Partial Public Class TTMCTCFile
             Dim atmp2 As String() = atmp(i).Split(valsplit)
             value2compare = String.Empty
             If Not atmp2(0).Length = 0 Then 'trovo il file con altri valori di check da controllare
-                ' ListDictionary returns Nothing for an extension that was never stored, and the
-                ' ContainsKey call then throws. Every referenced extension must therefore have
-                ' loaded in GetSpecialCheckFiles.
+                ' ListDictionary returns Nothing for an extension that was never stored; such a
+                ' reference is skipped like a missing section or entry.
                 file2go = DirectCast(Me.ListCheckFileList.Item(atmp2(0)), TTMCTCFile)
-                If file2go.ContainsKey(atmp2(1)) Then
+                If file2go IsNot Nothing AndAlso file2go.ContainsKey(atmp2(1)) Then
                     If file2go.Item(atmp2(1)).Contains(atmp2(2)) Then
                         value2compare = file2go.Item(atmp2(1), atmp2(2))
                     Else
@@ -461,16 +460,17 @@ Partial Public Class TTMCTCFile
                                 If Value.Length <> 0 AndAlso value2compare.Length <> 0 Then
                                     ' "H" values are read as HHmmss from the first six characters,
                                     ' e.g. "093015" is 09:30:15. Both sides get today's date, so
-                                    ' only the time of day is compared. Only format and overflow
-                                    ' errors are caught: a string shorter than six characters or
-                                    ' an hour above 23 throws ArgumentOutOfRangeException out of
-                                    ' this method.
+                                    ' only the time of day is compared. A string shorter than six
+                                    ' characters or an hour above 23 makes the piece fail, like
+                                    ' format and overflow errors.
                                     timecomp1 = New DateTime(Today.Year, Today.Month, Today.Day, Convert.ToInt32(Value.Substring(0, 2)), Convert.ToInt32(Value.Substring(2, 2)), Convert.ToInt32(Value.Substring(4, 2)))
                                     timecomp2 = New DateTime(Today.Year, Today.Month, Today.Day, Convert.ToInt32(value2compare.Substring(0, 2)), Convert.ToInt32(value2compare.Substring(2, 2)), Convert.ToInt32(value2compare.Substring(4, 2)))
                                     If DateTime.Compare(timecomp1, timecomp2) <= 0 Then Return False
                                 End If
                             End If
 
+                        Catch ex As ArgumentOutOfRangeException
+                            Return False
                         Catch ex As FormatException
                             Return False
                         Catch ex As OverflowException
@@ -488,6 +488,8 @@ Partial Public Class TTMCTCFile
                                 End If
                             End If
 
+                        Catch ex As ArgumentOutOfRangeException
+                            Return False
                         Catch ex As FormatException
                             Return False
                         Catch ex As OverflowException
@@ -505,6 +507,8 @@ Partial Public Class TTMCTCFile
                                 End If
                             End If
 
+                        Catch ex As ArgumentOutOfRangeException
+                            Return False
                         Catch ex As FormatException
                             Return False
                         Catch ex As OverflowException
@@ -522,6 +526,8 @@ Partial Public Class TTMCTCFile
                                 End If
                             End If
 
+                        Catch ex As ArgumentOutOfRangeException
+                            Return False
                         Catch ex As FormatException
                             Return False
                         Catch ex As OverflowException
