@@ -41,6 +41,7 @@ Public Class MctcCheckTests
         Assert.Equal({Code.ERR_MCTC_VALUE_FORMAT}, ReadPr2("Linea=x"))
         Assert.Equal({Code.ERR_MCTC_VALUE_FORMAT}, ReadPr2("Anno=20x1"))
         Assert.Equal({Code.ERR_MCTC_VALUE_FORMAT}, ReadPr2("DataAccettazione=31022020"))
+        Assert.Equal({Code.ERR_MCTC_VALUE_FORMAT}, ReadPr2("DataAccettazione=29021900"))
         Assert.Equal({Code.ERR_MCTC_VALUE_FORMAT}, ReadPr2("Colore=VERDE"))
         Assert.Equal({Code.ERR_MCTC_SPECIAL_CHECK_TODAY}, ReadPr2("DataPrenotazione=01012001"))
         Dim lane As New TTPr2File(w.Write(".PR2", "Linea=2"), w.CheckDir, "1", w.MctcIni)
@@ -54,6 +55,10 @@ Public Class MctcCheckTests
         Dim old As New TTPr2File(lastYear, w.CheckDir, "1", w.MctcIni)
         old.ReadFromFile()
         Assert.Equal({Code.ERR_FILE_NAME}, MctcFiles.Codes(old))
+        ' An optional entry whose name holds "TO" is optional like any other, not a range.
+        Dim rules As String = Path.Combine(w.CheckDir, "Check_a.pr2")
+        File.WriteAllText(rules, File.ReadAllText(rules).Replace("Note=0,F,0,30,0", "Note=0,F,0,30,0" & vbCrLf & "Motore=0,F,0,20,0").Replace("1=DatiLibrettoVeicolo-Note", "1=DatiLibrettoVeicolo-Note" & vbCrLf & "3=DatiLibrettoVeicolo-Motore"))
+        Assert.Empty(ReadPr2())
     End Sub
 
     <Fact>

@@ -167,7 +167,7 @@ Namespace CyreZo
         ''' integers, e.g. "1,A,0,10,2".
         ''' </summary>
         Private Const RegexCheckValueString As String = "^[01]{1}(,)[ABCDEFGHKLMNOPQRSTUVWXYdty]{1}(,)[01]{1}(,)[0-9]{1,}(,)[0-9]{1,}$"
-        Private Const RegexDateValueString As String = "^(?:(?:31()(?:0[13578]|1[02]))\1|(?:(?:29|30)()(?:0[1,3-9]|1[0-2])\2))(?:1[9]\d{2}|2[0,1]\d{2})$|^(?:0[1-9]|1\d|2[0-8])()(?:(?:0[1-9])|(?:1[0-2]))\3(?:1[9]\d{2}|2[0,1]\d{2})$|^(?:29()02\4((?:1[9]|2[0,1]))(?:([02468][480]|[13579][2,6]|)))$"
+        Private Const RegexDateValueString As String = "^(?:(?:31()(?:0[13578]|1[02]))\1|(?:(?:29|30)()(?:0[13-9]|1[0-2])\2))(?:1[9]\d{2}|2[01]\d{2})$|^(?:0[1-9]|1\d|2[0-8])()(?:(?:0[1-9])|(?:1[0-2]))\3(?:1[9]\d{2}|2[01]\d{2})$|^(?:29()02\4(?:(?:1[9]|2[01])(?:0[48]|[2468][048]|[13579][26])|2000))$"
 
         'Il testo che va incluso tra il primo "^" e l'ultimo "$" è come se fosse una regola unica che rappresenta 
         '(per convenzione GENERICO e che rappresenta qualunque data nel seguente formato DDMMYYYY che vada da 1 gennaio 1900 al 31 dicembre 2199
@@ -473,6 +473,7 @@ Namespace CyreZo
 
                     Return False
                 End If
+                Return True
             Else
                 For j As Int32 = 0 To specialCheck.Count - 1
                     Dim key As String = specialCheck(j)
@@ -585,6 +586,7 @@ Namespace CyreZo
                             FileMCTCVar.ReadFromFile()
                             If FileMCTCVar.ContainsErrorsOrWarnings() Then
                                 AddErrorToList(enErrorCode.ERR_MCTC_INI_FILE, enErrorType.ERROR_TYPE, Path.GetFullPath(FileMCTCVar.FileName))
+                                FileMCTCVar.CloseFile()
                                 Return
                             End If
                             Me.DataProtocolMctcIni = FileMCTCVar.Item(IDENTIFICAZIONEPROTOCOLLO, DATA)
@@ -667,6 +669,18 @@ Namespace CyreZo
             'verifichiamo il livello di errori se dopo il controllo dei valori numerici
             'riga per riga
             If Me.ContainsErrorsOrWarnings() Then
+                Dim lista(ListCheckFileList.Count - 1) As String
+
+                'prendiamo tutti i file aperti
+                ListCheckFileList.Keys.CopyTo(lista, 0)
+
+                For i As Int32 = 0 To lista.Length - 1
+                    CType(Me.ListCheckFileList.Item(lista(i)), TTMCTCFile).CloseFile()
+                Next
+                If FileMCTCVar IsNot Nothing Then
+                    'chiudiamo il file mctc 
+                    FileMCTCVar.CloseFile()
+                End If
                 Return
             End If
 
@@ -845,8 +859,8 @@ Namespace CyreZo
                     If separazione.Length >= 2 Then
                         Dim OptionalEntry As String = separazione(0)
 
-                        'è previsto che in definitiva si circonda un'optional entry che abbia un nome tale da contenere "to"
-                        If separazione(1).ToUpper().IndexOf("TO") <> -1 Then
+                        'è previsto che in definitiva si circonda un'optional entry che abbia un nome tale da contenere "_TO_"
+                        If separazione(1).ToUpper().IndexOf("_TO_") <> -1 Then
 
                             'la prima è la sezione e dopo il trattino l'entry optional 
                             'possiamo in questo caso trovarci in condizione dove abbiamo un'optional entry SEZ-1_TO_AS_3 nella quale dobbiamo trovare l'equivalenza a cui riferisce alla posizione relativa come con aziende sel la
@@ -1083,9 +1097,9 @@ Namespace CyreZo
                     Return True
                 Else
                     ' The For bound was fixed when the loop began. Once removals shrink the
-                    ' collection to j items or fewer, the loop must stop here before indexing past
+                    ' collection to j + 1 items or fewer, the loop must stop here before indexing past
                     ' the end.
-                    If CheckSections.Count <= j Then
+                    If CheckSections.Count <= j + 1 Then
                         Return False
                     End If
                 End If
