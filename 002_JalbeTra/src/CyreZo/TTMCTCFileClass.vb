@@ -114,6 +114,8 @@ Namespace CyreZo
                             NewValueD = New Date(Convert.ToInt32((SpecialCheckValue.Value.Substring(4, 4))), Convert.ToInt32(SpecialCheckValue.Value.Substring(2, 2)), Convert.ToInt32(SpecialCheckValue.Value.Substring(0, 2)))
                             OldValueD = New Date(Convert.ToInt32((SpecialCheckValue.OperationValue.Substring(4, 4))), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(2, 2)), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(0, 2)))
                             If NewValueD <= OldValueD Then Ok = False
+                        Catch ex3 As ArgumentOutOfRangeException
+                            Ok = False
                         Catch ex1 As FormatException
                             Ok = False
                             Exit Select
@@ -129,6 +131,8 @@ Namespace CyreZo
                             NewValueD = New Date(Convert.ToInt32((SpecialCheckValue.Value.Substring(4, 4))), Convert.ToInt32(nStr2), Convert.ToInt32(nStr1))
                             OldValueD = New Date(Convert.ToInt32((SpecialCheckValue.OperationValue.Substring(4, 4))), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(2, 2)), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(0, 2)))
                             If NewValueD <= OldValueD Then Ok = False
+                        Catch ex3 As ArgumentOutOfRangeException
+                            Ok = False
                         Catch ex1 As FormatException
                             Ok = False
                         Catch ex2 As OverflowException
@@ -155,6 +159,8 @@ Namespace CyreZo
                             OldValueD = New Date(Convert.ToInt32((SpecialCheckValue.OperationValue.Substring(4, 4))), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(2, 2)), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(0, 2)))
                             If NewValueD < OldValueD Then Ok = False
                             Exit Select
+                        Catch ex3 As ArgumentOutOfRangeException
+                            Ok = False
                         Catch ex1 As FormatException
                             Ok = False
                         Catch ex2 As OverflowException
@@ -169,6 +175,8 @@ Namespace CyreZo
                             NewValueD = New Date(Convert.ToInt32((SpecialCheckValue.Value.Substring(4, 4))), Convert.ToInt32(nStr2), Convert.ToInt32(nStr1))
                             OldValueD = New Date(Convert.ToInt32((SpecialCheckValue.OperationValue.Substring(4, 4))), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(2, 2)), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(0, 2)))
                             If NewValueD < OldValueD Then Ok = False
+                        Catch ex3 As ArgumentOutOfRangeException
+                            Ok = False
                         Catch ex1 As FormatException
                             Ok = False
                         Catch ex2 As OverflowException
@@ -195,6 +203,8 @@ Namespace CyreZo
                             OldValueD = New Date(Convert.ToInt32((SpecialCheckValue.OperationValue.Substring(4, 4))), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(2, 2)), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(0, 2)))
                             If NewValueD >= OldValueD Then Ok = False
                             Exit Select
+                        Catch ex3 As ArgumentOutOfRangeException
+                            Ok = False
                         Catch ex1 As FormatException
                             Ok = False
                         Catch ex2 As OverflowException
@@ -209,6 +219,8 @@ Namespace CyreZo
                             NewValueD = New Date(Convert.ToInt32((SpecialCheckValue.Value.Substring(4, 4))), Convert.ToInt32(nStr2), Convert.ToInt32(nStr1))
                             OldValueD = New Date(Convert.ToInt32((SpecialCheckValue.OperationValue.Substring(4, 4))), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(2, 2)), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(0, 2)))
                             If NewValueD >= OldValueD Then Ok = False
+                        Catch ex3 As ArgumentOutOfRangeException
+                            Ok = False
                         Catch ex1 As FormatException
                             Ok = False
                         Catch ex2 As OverflowException
@@ -235,6 +247,8 @@ Namespace CyreZo
                             OldValueD = New Date(Convert.ToInt32((SpecialCheckValue.OperationValue.Substring(4, 4))), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(2, 2)), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(0, 2)))
                             If NewValueD > OldValueD Then Ok = False
                             Exit Select
+                        Catch ex3 As ArgumentOutOfRangeException
+                            Ok = False
                         Catch ex1 As FormatException
                             Ok = False
                         Catch ex2 As OverflowException
@@ -249,6 +263,8 @@ Namespace CyreZo
                             NewValueD = New Date(Convert.ToInt32((SpecialCheckValue.Value.Substring(4, 4))), Convert.ToInt32(nStr2), Convert.ToInt32(nStr1))
                             OldValueD = New Date(Convert.ToInt32((SpecialCheckValue.OperationValue.Substring(4, 4))), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(2, 2)), Convert.ToInt32(SpecialCheckValue.OperationValue.Substring(0, 2)))
                             If NewValueD > OldValueD Then Ok = False
+                        Catch ex3 As ArgumentOutOfRangeException
+                            Ok = False
                         Catch ex1 As FormatException
                             Ok = False
                         Catch ex2 As OverflowException
