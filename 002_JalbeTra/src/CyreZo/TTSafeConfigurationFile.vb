@@ -192,6 +192,10 @@ Namespace CyreZo
                     ' end of the file. The checksum section and anything before it are left out,
                     ' so writing the code does not change the hash.
                     index = fileContent.IndexOf("["c, index + 1)
+                    If index = -1 Then
+                        AddErrorToList(TTErrorClass.enErrorCode.ERR_WRITE_FILE, TTErrorClass.enErrorType.ERROR_TYPE)
+                        Return
+                    End If
                     fileContent = fileContent.Substring(index)
                     checksum = ComputeChecksum(fileContent.ToString())
 
@@ -591,9 +595,9 @@ Namespace CyreZo
         ''' </summary>
         ''' <remarks></remarks>
         Protected Overrides Sub OtherChecks()
-            ' The checksum is verified only when earlier checks logged nothing; the model
-            ' comparison and recovery always run.
-            If Not ContainsErrorsOrWarnings() Then
+            ' The checksum is verified only when it is enabled and earlier checks logged nothing;
+            ' the model comparison and recovery always run.
+            If UseChecksum AndAlso Not ContainsErrorsOrWarnings() Then
                 'verify checksum
                 VerifyChecksum()
             End If
