@@ -83,9 +83,9 @@ Namespace CyreZo
                     Exit Sub
                 Else
                     ' Individua il carattere di separazione con il valore 
-                    ' ( TENERE IL CONTO DI EVENTUALI CARATTERI '=' NEL NOME 
+                    ' ( TENERE IL CONTO DI EVENTUALI CARATTERI '=' NEL VALORE
                     ' DELLA VARIBILE )
-                    entrySeparatorIndex = SectionRowArray(rowIndex).LastIndexOf("="c)
+                    entrySeparatorIndex = SectionRowArray(rowIndex).IndexOf("="c)
                     ' A key that appears twice makes Dictionary.Add throw ArgumentException.
                     Me.EntryAndValueListVar.Add _
                     (SectionRowArray(rowIndex).Substring(0, entrySeparatorIndex), _
