@@ -224,7 +224,7 @@ Namespace CyreZo
         Public Function GetSections() As StringCollection
 
             Dim StrCol As StringCollection
-            StrCol = CType(FileMCTC, CyreZo).GetSections()
+            StrCol = FileMCTC.GetSections()
             If FileMCTC.ContainsErrors Then
                 ErrorViewFileVar = enErrorLoadFile.ERR_FILE_INI
                 Return Nothing
