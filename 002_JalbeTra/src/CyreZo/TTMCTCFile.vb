@@ -218,7 +218,7 @@ Namespace CyreZo
         ''' <summary>
         ''' "-[=]" is .NET character class subtraction, which removes '=' from the allowed set.
         ''' </summary>
-        Private Const RegexStringValueStringWithoutDimension As String = "^[\x20-\x7F\xA0-\xFF\u20AC\u0081\u201A\u0192\u201E\u2026\u2020\u2021\u02C6\u2030\u0160\u2039\u0152\u008D\u017D\u008F\u0090\u2018\u2019\u201C\u201D\u2022\u2013\u2014\u02DC\u2122\u0161\u203A\u0153\u009D\u017E\u0187-[=]]{1," 'che vuol dire: "A" uno o piu' caratteri del carattere alfanumerico all'esclusione del carattere '=' 
+        Private Const RegexStringValueStringWithoutDimension As String = "^[\x20-\x7F\xA0-\xFF\u20AC\u0081\u201A\u0192\u201E\u2026\u2020\u2021\u02C6\u2030\u0160\u2039\u0152\u008D\u017D\u008F\u0090\u2018\u2019\u201C\u201D\u2022\u2013\u2014\u02DC\u2122\u0161\u203A\u0153\u009D\u017E\u0178-[=]]{1," 'che vuol dire: "A" uno o piu' caratteri del carattere alfanumerico all'esclusione del carattere '=' 
         Private Const RegexNumberValueStringWithoutDimension As String = "^\d{1,"
 
         ''' <summary>
@@ -228,7 +228,7 @@ Namespace CyreZo
         Private Const RegexDecimalValueStringWithoutDimension As String = "}\.\d{" 'che corrisponde ad una stringa che ha numeri prima del punto e dopo il punto e che va ripetuta almeno 1 volta
 
 
-        Private RegexStringForChecksum As String = "^[\x20-\x7F\xA0-\xFF\u20AC\u0081\u201A\u0192\u201E\u2026\u2020\u2021\u02C6\u2030\u0160\u2039\u0152\u008D\u017D\u008F\u0090\u2018\u2019\u201C\u201D\u2022\u2013\u2014\u02DC\u2122\u0161\u203A\u0153\u009D\u017E\u0187]{1,50}$" 'che vuol dire: "A" uno o piu' caratteri del carattere alfanumerico solo per 50 caratteri (e solo 50 per poter far funzionare il modulo rsa).
+        Private RegexStringForChecksum As String = "^[\x20-\x7F\xA0-\xFF\u20AC\u0081\u201A\u0192\u201E\u2026\u2020\u2021\u02C6\u2030\u0160\u2039\u0152\u008D\u017D\u008F\u0090\u2018\u2019\u201C\u201D\u2022\u2013\u2014\u02DC\u2122\u0161\u203A\u0153\u009D\u017E\u0178]{1,50}$" 'che vuol dire: "A" uno o piu' caratteri del carattere alfanumerico solo per 50 caratteri (e solo 50 per poter far funzionare il modulo rsa).
 
         Private Const RegexModuloRsaString As String = "^[a-zA-Z0-9=+/]"
 

@@ -26,7 +26,7 @@ Namespace CyreZo
         Friend Const Regexx20x255String As String = "\x20-\x7F\xA0-\xFF\u20AC\u0081\u201A\u0192\u201E\u2026\u2020" & _
                                                      "\u2021\u02C6\u2030\u0160\u2039\u0152\u008D\u017D\u008F\u0090" & _
                                                      "\u2018\u2019\u201C\u201D\u2022\u2013\u2014\u02DC\u2122\u0161" & _
-                                                     "\u203A\u0153\u009D\u017E\u0187"
+                                                     "\u203A\u0153\u009D\u017E\u0178"
 
 
         ''' <summary>
@@ -256,7 +256,7 @@ Namespace CyreZo
                 End If
 
                 If WantAllPREFile Then
-                    ResultList.Add(ListActiveFiles)
+                    ResultList.Add(ListInactiveFiles)
                     Return ResultList
                 End If
 
@@ -544,7 +544,7 @@ Namespace CyreZo
             ' directory is used.
             Dim DirWithLastChar As Integer = StartPath.LastIndexOf(DirVisaNameVar, StringComparison.InvariantCultureIgnoreCase)
             If DirWithLastChar <> -1 Then
-                StartPath = StartPath.Substring(0, DirWithLastChar + DirVisaNameVar.Length + 1)
+                StartPath = If(DirWithLastChar + DirVisaNameVar.Length < StartPath.Length, StartPath.Substring(0, DirWithLastChar + DirVisaNameVar.Length + 1), StartPath & Path.DirectorySeparatorChar)
             Else
                 StartPath = Directory.GetParent(StartPath).FullName
             End If
