@@ -273,6 +273,14 @@ Namespace LorraNix
                 ' stop bit. A port shared through SetSameCommunicationPort is replaced on this
                 ' device only.
                 CommObject = New SerialPort(PortNameVar, BaudRate, Parity.None, 8, StopBits.One)
+            Catch ex As ArgumentOutOfRangeException
+                CommunicationErrorVar = enCommunicationError.ERROR_PARAMETERS_TO_OPEN_PORT
+                CommunicationErrorHandler()
+                Return
+            Catch ex As ArgumentException
+                CommunicationErrorVar = enCommunicationError.ERROR_INVALID_PORT_NAME
+                CommunicationErrorHandler()
+                Return
             Catch ex As System.IO.IOException
                 CommunicationErrorVar = enCommunicationError.ERROR_OPEN_PORT
                 CommunicationErrorHandler()
@@ -355,12 +363,12 @@ Namespace LorraNix
                     ' never waits. For example, last send at tick 1000, now 1030, minimum gap 50:
                     ' the loop spins about 20 ms more. Sleep(0) gives up the time slice without
                     ' adding a fixed delay.
-                    If ((Not (TimeSendLastCommand = -1)) AndAlso ((Environment.TickCount - TimeSendLastCommand) < TimeBetweenTwoCommandsVar)) Then
-                        Do While ((Environment.TickCount - TimeSendLastCommand) < TimeBetweenTwoCommandsVar)
+                    If ((Not (TimeSendLastCommand = -1)) AndAlso (ElapsedSinceLastCommand() < TimeBetweenTwoCommandsVar)) Then
+                        Do While (ElapsedSinceLastCommand() < TimeBetweenTwoCommandsVar)
                             Threading.Thread.Sleep(0)
                         Loop
                     End If
-                    Console.WriteLine("Time = " & (Environment.TickCount - TimeSendLastCommand))
+                    Console.WriteLine("Time = " & ElapsedSinceLastCommand())
                     ' The send time is recorded only when CheckTime is set, so pacing counts only
                     ' from paced sends.
                     TimeSendLastCommand = Environment.TickCount
@@ -388,6 +396,9 @@ Namespace LorraNix
         End Sub
 
         Private TimeSendLastCommand As Integer = -1
+        Private Function ElapsedSinceLastCommand() As Long
+            Return (CLng(Environment.TickCount) - CLng(TimeSendLastCommand)) And &HFFFFFFFFL
+        End Function
         Friend CheckTime As Boolean
         Friend Function ReadToEnd() As String
             ' Reads up to the end-of-text character (code 3). ReadTo removes that character and
