@@ -348,7 +348,7 @@ Namespace LorraNix
         Return Nothing
       End Get
       Set(ByVal Value As RsCommands)
-        For Each key As Device In Me.Keys
+        For Each key As Device In New List(Of Device)(Me.Keys)
           If String.Equals(key.DeviceType, DeviceName) Then
             Me.Item(key) = Value
           End If
