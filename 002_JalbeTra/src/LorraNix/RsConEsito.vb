@@ -420,6 +420,12 @@ Namespace LorraNix
             If Not CheckList(RSE)(IndexCheckList).isProtectedCommand Then
                 For Cont As Integer = 0 To CheckList(RSE)(IndexCheckList).CheckValues.Count - 1
                     If CheckList(RSE)(IndexCheckList).CheckValues(Cont).CheckType = RsValues.enCheckType.VALUE Then
+                        If Cont >= ReceivedDataVar.Count Then
+                            Dim ErrorClass As New RsErrorObject
+                            ErrorClass.ErrorType = RsErrorObject.enErrorType.FEW_ARGUMENTS
+                            ListOfRsErrorsVar.Add(ErrorClass)
+                            Exit For
+                        End If
                         VerifyFormatValue(ReceivedDataVar.Item(Cont), _
                                       CheckList(RSE)(IndexCheckList).CheckValues(Cont))
                     ElseIf CheckList(RSE)(IndexCheckList).CheckValues(Cont).CheckType = RsValues.enCheckType.SECTION Then
@@ -504,7 +510,7 @@ Namespace LorraNix
                 Dim Rc4Object As New Rc4
                 Dim Chiave As String = String.Empty
                 Dim StringToVerify As String = ReceivedDataVar(0)
-                If System.Text.RegularExpressions.Regex.Match(StringToVerify, "^[0-9A-F]{1," & (CheckList(RSE)(IndexCheckList).CheckValues(0).NumCharacterValue * 2).ToString & "}$").Length <> StringToVerify.Length Then
+                If System.Text.RegularExpressions.Regex.Match(StringToVerify, "^[0-9A-F]{1," & (CheckList(RSE)(IndexCheckList).CheckValues(0).NumCharacterValue * 2).ToString & "}$").Length <> StringToVerify.Length OrElse StringToVerify.Length < 6 Then
                     CommunicationStatusVar = enCommunicationStatus.COMMUNICATION_ERROR
                     ErrorVar = enError.ERROR_ANSWER_RECEIVED
                     ErrorChecksum.ErrorType = RsErrorObject.enErrorType.FORMAT_ERROR
@@ -549,10 +555,10 @@ Namespace LorraNix
                                                                              MctcFileNameVar, OtherCheckFilePathVar)
                             FileCheck.FileName = FileResultName
                             FileCheck.ReadAndCheck()
+                            FileErrorCodeVar = New List(Of CyreZo.TTErrorClass)
                             If FileCheck.ContainsErrorsOrWarnings Then
                                 CommunicationStatusVar = enCommunicationStatus.COMMUNICATION_ERROR
                                 ErrorVar = enError.ERROR_ANSWER_RECEIVED
-                                FileErrorCodeVar = New List(Of CyreZo.TTErrorClass)
                                 For IndexError As Integer = 0 To FileCheck.ErrorsList.Count - 1
                                     Dim ErrorFile As New RsErrorObject
                                     ErrorFile.Name = FileCheck.ErrorsList(IndexError).SectionName & " - " & FileCheck.ErrorsList(IndexError).EntryName
