@@ -14,8 +14,9 @@ Public Class RsDeviceTests
     Private ReadOnly outcome As New BlockingCollection(Of String)
 
     Public Sub New()
-        MctcFiles.Save(Path.Combine(w.Root, "checkRs2.ini"), "[CASSA]|CommandRs=GV,GP|[CASSA_GV]|Protected=N|Version=1|Info=Peso,Data|Peso=1,N,0,5,0|Data=1,D,0,8,0|" &
+        MctcFiles.Save(Path.Combine(w.Root, "checkRs2.ini"), "[CASSA]|CommandRs=GV,GP,GZ|[CASSA_GV]|Protected=N|Version=1|Info=Peso,Data|Peso=1,N,0,5,0|Data=1,D,0,8,0|" &
             "[CASSA_GP]|Protected=Y|Version=1|Info=CRC,Codice,Importo|CRC=1,I,0,3,0|Codice=1,@F,0,6,0|Importo=1,N,0,5,0|" &
+            "[CASSA_GZ]|Protected=N|Version=1|Info=Firma|Firma=1,Z,0,4,0|" &
             "[RSE]|CommandRse=SE,SF,SP,SQ|[RSE_SE]|Protected=N|Version=1|Info=Sezione|Sezione=DatiLibrettoVeicolo-ac2-UGUALE|" &
             "[RSE_SF]|Protected=N|Version=1|Info=Sezione|Sezione=DatiLibrettoVeicolo-ac2-FILE|" &
             "[RSE_SP]|Protected=Y|Version=1|Info=CRC,Sezione|CRC=1,I,0,3,0|Sezione=Misure-dec-FILE|" &
@@ -95,6 +96,12 @@ Public Class RsDeviceTests
             Assert.Equal("error ERROR_ANSWER_RECEIVED", Result(Sub() senza.SendCommand("GV")))
             Assert.Equal({bad.Item2, bad.Item3.ToString()}, {rs.ListOfRsErrors.Single().Name, rs.ListOfRsErrors.Single().ErrorType.ToString()})
         Next
+        ' A Z value is exactly its length of letters, digits and "=".
+        dev.Values("GZ") = {"AB=4"}
+        Assert.Equal("answer AB=4", Result(Sub() senza.SendCommand("GZ")))
+        dev.Values("GZ") = {"AB-4"}
+        Assert.Equal("error ERROR_ANSWER_RECEIVED", Result(Sub() senza.SendCommand("GZ")))
+        Assert.Equal(RsErrorObject.enErrorType.FORMAT_ERROR, rs.ListOfRsErrors.Single().ErrorType)
 
         Dim key As String = RsUtility.CreateRC4Key()
         rs.ListOfRsDevice(0).RC4Key = key

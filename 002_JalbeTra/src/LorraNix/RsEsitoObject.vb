@@ -490,7 +490,7 @@ Namespace LorraNix
                             Return False
                         End If
                     Case "Z"c
-                        If Regex.Match(Value, "^[a-zA-Z0-9[=]]{" & CheckValue.NumCharacterValue & "}").Length = Value.Length Then
+                        If Regex.Match(Value, "^[a-zA-Z0-9=]{" & CheckValue.NumCharacterValue & "}").Length <> Value.Length Then
                             rsError.Name = CheckValue.NameValue
                             rsError.ErrorType = RsErrorObject.enErrorType.FORMAT_ERROR
                             rsError.Value = Value
@@ -704,7 +704,7 @@ Namespace LorraNix
             If ListOfRsDeviceVar.Item(DeviceType).CommunicationError <> RsDevice.enCommunicationError.NONE Then
                 ErrorVar = enError.ERROR_CLOSING_PORT
                 CommunicationStatusVar = enCommunicationStatus.COMMUNICATION_ERROR
-                CommunicationErrorHandler()
+                CommunicationErrorHandler(False)
             Else
                 CommunicationStatusVar = enCommunicationStatus.CLOSE_PORT
             End If
