@@ -593,7 +593,7 @@ Public Class RsSenzaEsito
                 If Not IsFounded Then
                     CommunicationStatusVar = enCommunicationStatus.COMMUNICATION_ERROR
                     ErrorVar = enError.ERROR_ANSWER_RECEIVED
-                    Err.ErrorType = LorraNix.RsErrorObject.enErrorType.TOO_MANY_ARGUMENTS
+                    Err.ErrorType = LorraNix.RsErrorObject.enErrorType.FEW_ARGUMENTS
                     Err.Name = String.Empty
                     ListOfRsErrorsVar.Add(Err)
                     Return False
@@ -684,7 +684,7 @@ Public Class RsSenzaEsito
                 TmpValue = ReceivedDataVar.Item(0)
 
                 'Controlla che la CRC sia un HEX string con un numero di caratteri in numero pari
-                If Not Regex.Match(TmpValue, "^[0-9A-F]{1," + (CheckList(DeviceInUse)(IndexCheckList).CheckValues.Item(0).NumCharacterValue * 2).ToString() + "}$").Length = TmpValue.Length Then
+                If (Not Regex.Match(TmpValue, "^[0-9A-F]{1," + (CheckList(DeviceInUse)(IndexCheckList).CheckValues.Item(0).NumCharacterValue * 2).ToString() + "}$").Length = TmpValue.Length) OrElse TmpValue.Length < 6 Then
                     'Se la CRC non è formalmente corretta...
                     CommunicationStatusVar = enCommunicationStatus.COMMUNICATION_ERROR
                     ErrorVar = enError.ERROR_ANSWER_RECEIVED
