@@ -114,27 +114,28 @@ Namespace LorraNix
             Dim Modulus As Byte() = Convert.FromBase64String(ModuleBase64String)
             Dim Exponent As Byte() = Convert.FromBase64String(ExponentBase64String)
 
-            Dim RsaAlgorithm As New System.Security.Cryptography.RSACryptoServiceProvider(RSA_BIT_SIZE)
-            Dim param As New System.Security.Cryptography.RSAParameters()
+            Using RsaAlgorithm As New System.Security.Cryptography.RSACryptoServiceProvider(RSA_BIT_SIZE)
+                Dim param As New System.Security.Cryptography.RSAParameters()
 
-            param.Modulus = Modulus
-            param.Exponent = Exponent
+                param.Modulus = Modulus
+                param.Exponent = Exponent
 
-            ' Only modulus and exponent are imported, so this instance can encrypt but cannot
-            ' decrypt.
-            RsaAlgorithm.ImportParameters(param)
-            ReDim sdata(RC4Key.Length - 1)
+                ' Only modulus and exponent are imported, so this instance can encrypt but cannot
+                ' decrypt.
+                RsaAlgorithm.ImportParameters(param)
+                ReDim sdata(RC4Key.Length - 1)
 
-            For m As Integer = 0 To RC4Key.Length - 1
-                ' Convert.ToByte throws OverflowException for characters above 255. Keys from
-                ' CreateRC4Key only hold codes 0 to 255.
-                sdata(m) = Convert.ToByte(RC4Key.Chars(m))
-            Next
+                For m As Integer = 0 To RC4Key.Length - 1
+                    ' Convert.ToByte throws OverflowException for characters above 255. Keys from
+                    ' CreateRC4Key only hold codes 0 to 255.
+                    sdata(m) = Convert.ToByte(RC4Key.Chars(m))
+                Next
 
-            ' False selects PKCS#1 v1.5 padding, not OAEP, and the decrypting side must match.
-            ' With a 128-byte modulus at most 117 bytes fit, and the result is 128 bytes, or 172
-            ' Base64 characters.
-            encrypted = RsaAlgorithm.Encrypt(sdata, False)
+                ' False selects PKCS#1 v1.5 padding, not OAEP, and the decrypting side must match.
+                ' With a 128-byte modulus at most 117 bytes fit, and the result is 128 bytes, or 172
+                ' Base64 characters.
+                encrypted = RsaAlgorithm.Encrypt(sdata, False)
+            End Using
 
             Return Convert.ToBase64String(encrypted)
 
