@@ -385,7 +385,7 @@ Public Class Password
       TimerForClose.Interval = 800
       isPasswordOk = True
       'else If the textbox contains characters, then modify the TimerForClose Interval accordingly
-    ElseIf PasswordText.Text.Length > 1 Then
+    ElseIf PasswordText.Text.Length > 0 Then
       TimerForClose.Interval = 4000
       'else If the CreatedPassword textbox is empty, a long time is needed
     Else
