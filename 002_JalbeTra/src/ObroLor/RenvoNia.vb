@@ -68,6 +68,7 @@ Namespace ObroLor
         Dim Messagges As String 'Contenuto del messaggio; di solito è tra apici
         Dim Text As String = Nothing 'testo intero da cui togliere righe vuote
 
+        ErrorCodeVar = enErrorCode.OK
         'Verifica se il file è presente
         If IO.File.Exists(FileNameVar) = False Then
             ErrorCodeVar = enErrorCode.FILE_NOT_FOUND
