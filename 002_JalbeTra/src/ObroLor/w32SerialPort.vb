@@ -124,10 +124,14 @@ Namespace ObroLor
                     Dim currentControl As Integer
 
                     ' --- This gets the actual com ports
-                    Dim actualCOMPorts() As String = _
+                    Dim serialCommKey As RegistryKey = _
                     Registry.LocalMachine.OpenSubKey( _
-                    "HARDWARE\\DEVICEMAP\\SERIALCOMM\\", False). _
-                    GetValueNames()
+                    "HARDWARE\\DEVICEMAP\\SERIALCOMM\\", False)
+
+                    Dim actualCOMPorts() As String = New String() {}
+                    If serialCommKey IsNot Nothing Then
+                        actualCOMPorts = serialCommKey.GetValueNames()
+                    End If
 
                     ' --- Cycle through each port
                     For currentControl = 0 To actualCOMPorts.Length - 1
@@ -135,8 +139,7 @@ Namespace ObroLor
                         Dim w32_comPort As New w32SerialPort
 
                         Dim displayCom1() As Char = _
-                        Microsoft.Win32.Registry.LocalMachine.OpenSubKey _
-                        ("HARDWARE\\DEVICEMAP\\SERIALCOMM").GetValue( _
+                        serialCommKey.GetValue( _
                         actualCOMPorts(currentControl)).ToString.ToCharArray
 
                         ' Only the digits after the first three characters are kept. For example,
@@ -156,6 +159,10 @@ Namespace ObroLor
 
                         iSerialPorts.Add(w32_comPort)
                     Next
+
+                    If serialCommKey IsNot Nothing Then
+                        serialCommKey.Close()
+                    End If
 
                 ' Calling this again while the worker is still busy throws
                 ' InvalidOperationException.
