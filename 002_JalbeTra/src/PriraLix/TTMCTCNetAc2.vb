@@ -104,6 +104,7 @@ Namespace PriraLix
             MyVehiclesList.ApplicationName = ApplicationNameVar
 
             'Inizializza le proprieta' di osservazione di Watcher
+            CloseForm = False
             Ac2Watcher = New FileSystemWatcher
 
             'Inizializza gli Handler per gestire Eventi File
@@ -123,6 +124,8 @@ Namespace PriraLix
             ' This makes the next timer tick return without re-enabling the timer, so the closed
             ' list is never rebuilt.
             CloseForm = True 'Chiude Lista Veicoli
+            Ac2Watcher.Dispose()
+            If Not TimerFile Is Nothing Then TimerFile.Dispose()
 
             SelectedFileNameVar = MyVehiclesList.FileName
 
