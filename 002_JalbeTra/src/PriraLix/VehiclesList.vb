@@ -126,6 +126,7 @@ Namespace PriraLix
             ' Clear also removes the columns, so adding them again below does not double them on
             ' PlateList.
             PlateList.Clear()
+            ListOfDuplicatedPlates.Clear()
 
             ' 400 + 238 + 238 = 876 pixels, which fits inside the 883-pixel-wide lists.
             Dim firstColumn As Integer = 400
@@ -284,6 +285,7 @@ Namespace PriraLix
 
         Public Sub RecreateList(ByVal MyVehicleList As JalbeTra.CyreZo.TTListInfoVehicles)
             PlateList.Items.Clear()      'Elimino tutte le righe della tabella
+            ListOfDuplicatedPlates.Items.Clear()
             ' Lets the cleared list repaint before it is rebuilt.
             System.Windows.Forms.Application.DoEvents()
 
