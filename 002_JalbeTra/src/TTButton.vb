@@ -21,6 +21,7 @@ Partial Public Class TTButton
     Private LabelBackColor As Color
 
     Private ImagePath As String
+    Private LoadedImage As Image
     Private ButtonForeColor As Color
 
     ''' <summary>
@@ -185,7 +186,11 @@ Partial Public Class TTButton
             If Not ImagePath Is Nothing AndAlso ImagePath.Length <> 0 AndAlso (System.IO.File.Exists(ImagePath)) Then
                 Try
                     ' A file that cannot be loaded leaves the current Image unchanged.
-                    Image = Image.FromFile(ImagePath)
+                    Dim NewImage As Image = Image.FromFile(ImagePath)
+                    Dim OldImage As Image = Image
+                    Image = NewImage
+                    If OldImage IsNot Nothing AndAlso OldImage Is LoadedImage Then OldImage.Dispose()
+                    LoadedImage = NewImage
                 Catch ex As SystemException
 
                 End Try
