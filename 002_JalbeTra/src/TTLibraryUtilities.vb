@@ -344,6 +344,8 @@ Friend Module TTLibraryUtilities
 
             ' 130 is added to the measured text height. Example: 3 lines of 45 give 135 + 130
             ' = 265.
+            MyGraphics.Dispose()
+            G.Dispose()
             TTMsgWindow.Height = (Convert.ToInt32(System.Math.Round(Altezza, 0)) + 130)
         End If
 
@@ -354,7 +356,7 @@ Friend Module TTLibraryUtilities
                 If interval = -1 Then
                     interval = 5000
                 End If
-                TTMsgWindow.IntervalTimer = 5000
+                TTMsgWindow.IntervalTimer = interval
                 TTMsgWindow.TypePopUp = MsgWindow.enTypePopUp.TIMED
 
             Case MsgWindow.enTypePopUp.YES_OR_NO
@@ -389,7 +391,9 @@ Friend Module TTLibraryUtilities
         End If
 
         ' PressedKey is read after the dialog has closed.
-        Return TTMsgWindow.PressedKey
+        Dim Pressed As MsgWindow.enPressedKey = TTMsgWindow.PressedKey
+        TTMsgWindow.Dispose()
+        Return Pressed
 
     End Function
 
