@@ -543,6 +543,7 @@ Public Class EvbeTor
             Case enStatusButton.FWD_MODE
 
             Case enStatusButton.STOP_MODE
+                If LastIndex = 0 Then Exit Sub
                 If BarValues.Value > LastIndex - 1 Then
                     BarValues.Value = LastIndex - 1
                 End If
@@ -663,6 +664,9 @@ Public Class EvbeTor
 
         End Select
 
+        g.Dispose()
+        pBox.Dispose()
+
         ReloadMeasureUnitPosition()
 
     End Sub
@@ -690,6 +694,8 @@ Public Class EvbeTor
 
         MeasureUnitLabel.Left = Convert.ToInt32(MeasureUnitLeft + 20)
         MeasureUnitLabel.Top = TitleLabel.Top + TitleLabel.Height - MeasureUnitLabel.Height - 5
+        g.Dispose()
+        pBox.Dispose()
 
         ReloadExpAndFootMeasureUnitPosition()
 
@@ -734,6 +740,9 @@ Public Class EvbeTor
 
         End Select
 
+        g.Dispose()
+        pBox.Dispose()
+
     End Sub
 
     ''' <summary>
@@ -746,6 +755,8 @@ Public Class EvbeTor
         Dim ValueSize As SizeF = g.MeasureString(ValueLabel.Text, ValueLabel.Font)
         ValueLabel.Left = Convert.ToInt32(Me.Width - 10 - ValueSize.Width)
         ValueLabel.Top = Convert.ToInt32(HorizontalLineLocation.Y - ValueSize.Height - 3)
+        g.Dispose()
+        pBox.Dispose()
     End Sub
 
     ''' <summary>
@@ -773,6 +784,8 @@ Public Class EvbeTor
         ReloadMinimumAndMaximumPosition()
         ReDim GraphValues(BarValues.Maximum)
         ReDim MyPoints(BarValues.Maximum)
+        StartIndex = 0
+        LastIndex = 0
     End Sub
 
     ''' <summary>
@@ -799,12 +812,14 @@ Public Class EvbeTor
                     ' In STOP_MODE a 6 px circle marks the point at the bar's position. The bar
                     ' value must be a valid index into MyPoints.
                     Dim CurrentPosition As PointF = MyPoints(BarValues.Value)
-                    G.DrawPie(New Pen(Drawing.Color.GreenYellow), CurrentPosition.X - 3, CurrentPosition.Y - 3, 6, 6, 0, 360)
-                    G.FillPie(New SolidBrush(Drawing.Color.Yellow), CurrentPosition.X - 3, CurrentPosition.Y - 3, 6, 6, 0, 360)
+                    G.DrawPie(Pens.GreenYellow, CurrentPosition.X - 3, CurrentPosition.Y - 3, 6, 6, 0, 360)
+                    G.FillPie(Brushes.Yellow, CurrentPosition.X - 3, CurrentPosition.Y - 3, 6, 6, 0, 360)
                 End If
 
             End If
         End If
+
+        p.Dispose()
 
     End Sub
 
