@@ -363,7 +363,9 @@ Namespace ValsaTra
             ' Checks again
             If isRegionOK(rGradient) Then
                 ' Draws the gradient
-                g.FillRectangle(GetGradient(rGradient, b, angle), rGradient)
+                Using gradientBrush As Drawing2D.LinearGradientBrush = GetGradient(rGradient, b, angle)
+                    g.FillRectangle(gradientBrush, rGradient)
+                End Using
             End If
         End Sub
 
@@ -461,6 +463,8 @@ Namespace ValsaTra
             ' Fills the ramaining region
             pGradient.InterpolationColors = gradient
             g.FillRectangle(pGradient, r)
+            pGradient.Dispose()
+            path.Dispose()
 
         End Sub
 
@@ -502,9 +506,10 @@ Namespace ValsaTra
             stringFormat.LineAlignment = StringAlignment.Center
 
             Dim measureBox As New PictureBox()
+            Dim measureGraphics As Graphics = measureBox.CreateGraphics()
             ' AddString takes the em size in world units, not points, so the point size is
             ' converted with the vertical DPI. 12 pt at 96 DPI gives 12 * 96 / 72 = 16.
-            Dim fontSize As Single = measureBox.CreateGraphics().DpiY * textFont.Size / 72
+            Dim fontSize As Single = measureGraphics.DpiY * textFont.Size / 72
             path.AddString(text, textFont.FontFamily, textFont.Style, fontSize, place, stringFormat)
 
             ' These bounds are taken before the superscript and subscript are added, so both are
@@ -519,6 +524,7 @@ Namespace ValsaTra
                 ' added below at the converted pixel size, and sr only supplies the offsets.
                 sPath.AddString(superscript, sFont.FontFamily, sFont.Style, sFont.Size, New Point, stringFormat)
                 Dim sr As RectangleF = sPath.GetBounds
+                sPath.Dispose()
                 ' The centred format puts the string's middle on the origin point. Half the
                 ' measured width is therefore added so the text starts just right of the main
                 ' text.
@@ -526,7 +532,7 @@ Namespace ValsaTra
                 ' The superscript rises a quarter of its measured height above the top of the main
                 ' text. The subscript below mirrors this under the bottom.
                 sr.Y = r.Top - (sr.Height / 4) + 1
-                Dim sFontSize As Single = measureBox.CreateGraphics().DpiY * sFont.Size / 72
+                Dim sFontSize As Single = measureGraphics.DpiY * sFont.Size / 72
                 path.AddString(superscript, sFont.FontFamily, sFont.Style, sFontSize, sr.Location, stringFormat)
             End If
 
@@ -535,11 +541,15 @@ Namespace ValsaTra
                 Dim sPath As New Drawing2D.GraphicsPath
                 sPath.AddString(subscript, sFont.FontFamily, sFont.Style, sFont.Size, New Point, stringFormat)
                 Dim sr As RectangleF = sPath.GetBounds
+                sPath.Dispose()
                 sr.X = r.Right + ((sr.Width / 2) + 1)
                 sr.Y = r.Bottom + ((sr.Height / 4) - 1)
-                Dim sFontSize As Single = measureBox.CreateGraphics().DpiY * sFont.Size / 72
+                Dim sFontSize As Single = measureGraphics.DpiY * sFont.Size / 72
                 path.AddString(subscript, sFont.FontFamily, sFont.Style, sFontSize, sr.Location, stringFormat)
             End If
+            measureGraphics.Dispose()
+            measureBox.Dispose()
+            stringFormat.Dispose()
 
 
 
