@@ -106,7 +106,11 @@ Public Class TTButtonH
         Dim measureBox As New PictureBox
         Dim actualNumOfLinesInByLabel As Integer
 
-        Dim displayPictureBoxLabel As SizeF = measureBox.CreateGraphics.MeasureString(Me.Text, Me.Font)
+        Dim displayPictureBoxLabel As SizeF
+        Using measureGraphics As Graphics = measureBox.CreateGraphics
+            displayPictureBoxLabel = measureGraphics.MeasureString(Me.Text, Me.Font)
+        End Using
+        measureBox.Dispose()
         Dim result, division As Integer
         ' Estimates the line count as the measured width divided by Width - 10, rounded up. E.g.
         ' Width 143 and text 300 px wide: 300 > 123, DivRem(300, 133) gives 2 remainder 34, so 3.
@@ -201,6 +205,8 @@ Public Class TTButtonH
                 actualNumOfLinesInByLabel = actualNumOfLinesInByLabel + 1
             End If
         Loop While index <> -1
+        g.Dispose()
+        measureBox.Dispose()
         Return actualNumOfLinesInByLabel
     End Function
 
@@ -454,6 +460,11 @@ Public Class TTButtonH
 
             Me.ButtonImageVar = Value
 
+            If Me.MyImage IsNot Nothing Then
+                Me.MyImage.Dispose()
+                Me.MyImage = Nothing
+            End If
+
             If (Me.ButtonImageVar IsNot Nothing) AndAlso (Me.ButtonImageVar.Length <> 0) AndAlso (File.Exists(Me.ButtonImageVar)) Then
                 Me.MyImage = Image.FromFile(Me.ButtonImageVar)
             End If
@@ -542,7 +553,9 @@ Public Class TTButtonH
             If Me.Focused Then
                 ' The whole area is filled with the border colour first, then the gradient is
                 ' drawn over it with FlatAppearance.BorderSize passed along.
-                pe.Graphics.FillRectangle(New SolidBrush(SyriZa.TTButtonFocusBorderColor), Me.ClientRectangle)
+                Using borderBrush As New SolidBrush(SyriZa.TTButtonFocusBorderColor)
+                    pe.Graphics.FillRectangle(borderBrush, Me.ClientRectangle)
+                End Using
                 ' With UseColorBrand set, BackColorGradient is not used.
                 If UseColorBrand = True Then
                     SyriZa.TTGradientFill(SyriZa.ColorBrand, Me.ClientRectangle, pe.Graphics, Me.FlatAppearance.BorderSize, -90.0!)
@@ -550,13 +563,19 @@ Public Class TTButtonH
                     SyriZa.TTGradientFill(Me.BackColorGradient, Me.ClientRectangle, pe.Graphics, Me.FlatAppearance.BorderSize, -90.0!)
                 End If
             Else
-                pe.Graphics.FillRectangle(New SolidBrush(SyriZa.TTButtonBorderColor), Me.ClientRectangle)
+                Using borderBrush As New SolidBrush(SyriZa.TTButtonBorderColor)
+                    pe.Graphics.FillRectangle(borderBrush, Me.ClientRectangle)
+                End Using
                 SyriZa.TTGradientFill(SyriZa.TTButtonLightGrayGraduated, Me.ClientRectangle, pe.Graphics, Me.FlatAppearance.BorderSize, -90.0!)
 
             End If
 
-            pe.Graphics.DrawString(Me.Text, Me.Font, New SolidBrush(Me.ButtonForeColor), Me.textRect, Me.textAlignment)
-            pe.Graphics.DrawString(Me.FunctionalKeyText, Me.FunctionalKeyFont, New SolidBrush(Me.FunctionalKeyForeColor), Me.functionalKeyRect, Me.functionalKeyAlignment)
+            Using textBrush As New SolidBrush(Me.ButtonForeColor)
+                pe.Graphics.DrawString(Me.Text, Me.Font, textBrush, Me.textRect, Me.textAlignment)
+            End Using
+            Using keyBrush As New SolidBrush(Me.FunctionalKeyForeColor)
+                pe.Graphics.DrawString(Me.FunctionalKeyText, Me.FunctionalKeyFont, keyBrush, Me.functionalKeyRect, Me.functionalKeyAlignment)
+            End Using
 
             If Not Me.ButtonImage Is Nothing AndAlso Not Me.ButtonImage.Equals(String.Empty) AndAlso Not MyImage Is Nothing Then
                 ' A failed DrawImage is ignored, so the text already drawn stays and painting does
