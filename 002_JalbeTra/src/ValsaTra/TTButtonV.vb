@@ -112,7 +112,7 @@ Public Class TTButtonV
     End Property
     Public Property FunctionalKeyBackColor() As System.Drawing.Color
         Get
-            Return Me.BackColor
+            Return FunctionalKeyBackColorVar
         End Get
         Set(ByVal Value As Color)
             FunctionalKeyBackColorVar = Value
@@ -203,23 +203,31 @@ Public Class TTButtonV
         MyBase.OnPaint(pe)
         If Not Me.Enabled Then
             ' The solid fill covers the whole client area before the gradient is drawn over it.
-            pe.Graphics.FillRectangle(New SolidBrush(SyriZa.TTButtonBorderColor), Me.ClientRectangle)
+            Using borderBrush As New SolidBrush(SyriZa.TTButtonBorderColor)
+                pe.Graphics.FillRectangle(borderBrush, Me.ClientRectangle)
+            End Using
             SyriZa.TTGradientFill(SyriZa.TTButtonLightGrayGraduated, Me.ClientRectangle, pe.Graphics, Me.FlatAppearance.BorderSize, -90)
             ' Disabled text is always drawn light gray, whatever colours are set.
             pe.Graphics.DrawString(Text, Font, Brushes.LightGray, textRect, textAlignment)
             pe.Graphics.DrawString(FunctionalKeyText, FunctionalKeyFont, Brushes.LightGray, functionalKeyRect, functionalKeyAlignment)
         Else
             If Me.Focused Then
-                pe.Graphics.FillRectangle(New SolidBrush(SyriZa.TTButtonFocusBorderColor), Me.ClientRectangle)
+                Using focusBrush As New SolidBrush(SyriZa.TTButtonFocusBorderColor)
+                    pe.Graphics.FillRectangle(focusBrush, Me.ClientRectangle)
+                End Using
                 SyriZa.TTGradientFill(SyriZa.ColorBrand, Me.ClientRectangle, pe.Graphics, Me.FlatAppearance.BorderSize, -90)
             Else
-                pe.Graphics.FillRectangle(New SolidBrush(SyriZa.TTButtonBorderColor), Me.ClientRectangle)
+                Using borderBrush As New SolidBrush(SyriZa.TTButtonBorderColor)
+                    pe.Graphics.FillRectangle(borderBrush, Me.ClientRectangle)
+                End Using
                 SyriZa.TTGradientFill(SyriZa.TTButtonLightGrayGraduated, Me.ClientRectangle, pe.Graphics, Me.FlatAppearance.BorderSize, -90)
             End If
             ' Text colour comes from SyriZa.TTButtonForeColor, not from ForeColor. Font here
             ' is this class's Font, ButtonFont.
-            pe.Graphics.DrawString(Text, Font, New SolidBrush(SyriZa.TTButtonForeColor), textRect, textAlignment)
-            pe.Graphics.DrawString(FunctionalKeyText, FunctionalKeyFont, New SolidBrush(SyriZa.TTButtonForeColor), functionalKeyRect, functionalKeyAlignment)
+            Using foreBrush As New SolidBrush(SyriZa.TTButtonForeColor)
+                pe.Graphics.DrawString(Text, Font, foreBrush, textRect, textAlignment)
+                pe.Graphics.DrawString(FunctionalKeyText, FunctionalKeyFont, foreBrush, functionalKeyRect, functionalKeyAlignment)
+            End Using
         End If
     End Sub
     Private Sub TTButtonH_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.MouseEnter
