@@ -101,7 +101,8 @@ Public Class TTDisplayCommunication
     Protected Overrides Sub OnResize(ByVal e As System.EventArgs)
         MyBase.OnResize(e)
         ' With the height at half the width, a splitter at Height makes the left half square.
-        Me.CommunicationContainer.SplitterDistance = Me.Height
+        Dim maxDistance As Integer = Me.CommunicationContainer.Width - Me.CommunicationContainer.Panel2MinSize - Me.CommunicationContainer.SplitterWidth
+        Me.CommunicationContainer.SplitterDistance = Math.Max(Me.CommunicationContainer.Panel1MinSize, Math.Min(Me.Height, maxDistance))
     End Sub
 
     Private Sub TimerBlinking_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerBlinking.Tick
