@@ -34,6 +34,7 @@ Partial Public Class TTFormBar
 	Private _program As String = ""
 	Private _version As String = ""
 	Private _plate_color As New Pen(Color.Black)
+	Private _plate_fore_color As Color = Color.Black
 
 
 #End Region
@@ -119,14 +120,14 @@ Partial Public Class TTFormBar
 					' from SystemException.
 					Try
 						'Carico l'immagine dal disco
-						DemoPicture.Image = Image.FromFile(doc)
+						ReplaceDemoImage(Image.FromFile(doc))
 					Catch ex As SystemException
 						'In caso di errore, non visualizzo immagine
 					End Try
 				End If
 			Else
 				'Se non utilizzo immagine demo rimuovo quella magari già caricata
-				DemoPicture.Image = Nothing
+				ReplaceDemoImage(Nothing)
 			End If
 		End Set
 	End Property
@@ -213,10 +214,10 @@ Partial Public Class TTFormBar
 	End Property
 	Public Shadows Property PlateForeColor() As Color
 		Get
-			Return _plate_color.Color
+			Return _plate_fore_color
 		End Get
 		Set(ByVal value As Color)
-			_plate_color.Color = value
+			_plate_fore_color = value
 			Me.Invalidate()
 		End Set
 	End Property
@@ -235,7 +236,7 @@ Partial Public Class TTFormBar
 			If System.IO.File.Exists(doc) Then
 				Try
 					'Carico l'immagine dal disco
-					DemoPicture.Image = Image.FromFile(doc)
+					ReplaceDemoImage(Image.FromFile(doc))
 				Catch ex As SystemException
 					'In caso di errore, non visualizzo immagine
 				End Try
@@ -252,6 +253,12 @@ Partial Public Class TTFormBar
 			DemoPicture.Visible = value
 		End Set
 	End Property
+
+	Private Sub ReplaceDemoImage(ByVal img As Image)
+		Dim old As Image = DemoPicture.Image
+		DemoPicture.Image = img
+		If old IsNot Nothing Then old.Dispose()
+	End Sub
 
 #Region " Metodi pubblici "
 
@@ -296,13 +303,17 @@ Partial Public Class TTFormBar
 			' The gradient is painted first so the text drawn after it stays on top. DemoPicture,
 			' as a child control, is drawn over all of this.
 			SyriZa.TTGradientFill(SyriZa.ColorBrand, Me.ClientRectangle, e.Graphics, 0, -90)
-			e.Graphics.DrawString(ProgramName, Me.Font, New SolidBrush(SyriZa.TTButtonForeColor), programRect, programAlignment)
-			e.Graphics.DrawString(VersionNumber, Me.Font, New SolidBrush(SyriZa.TTButtonForeColor), versionRect, versionAlignment)
-			e.Graphics.DrawString(Title, TitleFont, New SolidBrush(SyriZa.TTButtonForeColor), titleRect, titleAlignment)
+			Using textBrush As New SolidBrush(SyriZa.TTButtonForeColor)
+				e.Graphics.DrawString(ProgramName, Me.Font, textBrush, programRect, programAlignment)
+				e.Graphics.DrawString(VersionNumber, Me.Font, textBrush, versionRect, versionAlignment)
+				e.Graphics.DrawString(Title, TitleFont, textBrush, titleRect, titleAlignment)
+			End Using
 
 			' The plate text is filled with a gradient brush sized to plateRect rather than a
 			' solid colour.
-			e.Graphics.DrawString(Plate, PlateFont, SyriZa.GetGradient(plateRect, SyriZa.GradientPlateText, -90), plateRect, plateAlignment)
+			Using plateBrush As Brush = SyriZa.GetGradient(plateRect, SyriZa.GradientPlateText, -90)
+				e.Graphics.DrawString(Plate, PlateFont, plateBrush, plateRect, plateAlignment)
+			End Using
 		End If
 	End Sub
 
