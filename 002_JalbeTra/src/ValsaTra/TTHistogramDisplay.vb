@@ -243,10 +243,10 @@ Namespace ValsaTra
             PrincipalContainer.Panel1Collapsed = False
             PrincipalContainer.Panel2Collapsed = False
 
-            ' At or past Width − SplitterWidth the lower area collapses, and negatives collapse
-            ' the title band. Example: Width 250 with a 1 px splitter collapses from 249 up.
-            If value >= Me.Width - PrincipalContainer.SplitterWidth Then
-                value = Me.Width
+            ' At or past Height − SplitterWidth the lower area collapses, and negatives collapse
+            ' the title band. Example: Height 350 with a 1 px splitter collapses from 349 up.
+            If value >= Me.Height - PrincipalContainer.SplitterWidth Then
+                value = Me.Height
                 PrincipalContainer.Panel2Collapsed = True
             ElseIf value < 0 Then
                 value = 0
@@ -841,11 +841,12 @@ Namespace ValsaTra
             Return UseLimitVar
         End Get
         Set(ByVal value As Boolean)
-            ' Only toggles visibility. The line is moved only by ValueLimit, AxisSize and Size,
-            ' not by this setter or by scale changes.
+            ' Toggles visibility and places the line when switched on. Otherwise the line is moved
+            ' only by ValueLimit, AxisSize and Size, not by scale changes.
             UseLimitVar = value
             If value Then
                 LineOfLimit.Visible = True
+                Me.ReCreateAxis()
             Else
                 LineOfLimit.Visible = False
             End If
@@ -910,7 +911,7 @@ Namespace ValsaTra
 
     ''' <summary>
     ''' The axes and limit line are 2 px bordered labels. The limit line starts on the X axis until
-    ''' ValueLimit places it.
+    ''' ValueLimit or UseLimit places it.
     ''' </summary>
     Private Sub CreateAxis()
         AxisX = New Label
@@ -1144,6 +1145,8 @@ Namespace ValsaTra
                 FootTitleLabelSize = g.MeasureString(FootTitleLabel.Text, FootTitleLabel.Font).Height
                 FootTitleLabel.Top = CInt(TitleLabel.Top + TitleLabelSize.Height - FootTitleLabelSize)
         End Select
+        g.Dispose()
+        PictureTest.Dispose()
     End Sub
 
     Private Sub ReloadExpAndFootMeasureUnitPosition()
@@ -1221,6 +1224,8 @@ Namespace ValsaTra
                 FootMeasureUnitLabel.Left = Me.Size.Width - MaxWidth - 5
                 MeasureUnitLabel.Left = FootMeasureUnitLabel.Left - CInt(MeasureUnitLabelSize.Width) - 3
         End Select
+        g.Dispose()
+        PictureTest.Dispose()
     End Sub
 
     Private Sub RefreshColor()
@@ -1280,8 +1285,8 @@ Namespace ValsaTra
                 SecondaryContainer.Panel1.ForeColor = Me.HistogramDisableForeColorVar
                 SecondaryContainer.Panel2.BackColor = Me.ValueDisableBackColorVar
                 SecondaryContainer.Panel2.ForeColor = Me.ValueDisableForeColorVar
-                SecondaryContainer.Panel2.BackColor = Me.ValueDisableBackColorVar
-                SecondaryContainer.Panel2.ForeColor = Me.ValueDisableForeColorVar
+                ValueLabel.BackColor = Me.ValueDisableBackColorVar
+                ValueLabel.ForeColor = Me.ValueDisableForeColorVar
                 For I As Integer = 0 To ListOfLabel.Count - 1
                     CType(ListOfLabel(I), Label).ForeColor = Me.HistogramDisableForeColorVar
                     CType(ListOfLabel(I), Label).BackColor = Me.HistogramDisableBackColorVar
@@ -1332,6 +1337,7 @@ Namespace ValsaTra
                         Exit For
                     End If
                 Next
+                ListOfLabel(I).Dispose()
             Next
 
             ListOfLabel.Clear()
