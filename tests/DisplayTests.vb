@@ -90,6 +90,15 @@ Public Class DisplayTests
     Public Sub L3_HorizontalDisplayShowsTitleValueAndUnit()
         Dim h As TTHorizontalDisplay = Run(Function() New TTHorizontalDisplay With {.Title = "Speed", .Value = "50", .MeasureUnit = "km/h", .ValueForeColor = Color.Lime})
         Assert.True(Count(Paint(h), Color.Lime) > 100)
+        ' Focus on the display passes on to the input with the next tab index.
+        Assert.True(Run(Function()
+                            Dim after As New TextBox With {.TabIndex = 2}
+                            stage.Controls.AddRange({New TextBox With {.TabIndex = 0}, after})
+                            h.TabIndex = 1
+                            h.Focus()
+                            Settle()
+                            Return stage.ActiveControl Is after
+                        End Function))
     End Sub
 
     Private Shared Function Member(Of T)(owner As Object, name As String) As T

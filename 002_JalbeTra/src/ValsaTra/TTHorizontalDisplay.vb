@@ -202,6 +202,8 @@ Public Class TTHorizontalDisplay
                 Me.FootTitleLabel.Visible = True
 
         End Select
+        PanelGraphics.Dispose()
+        PictureBox.Dispose()
     End Sub
 
     Private Sub ReloadExpAndFootMeasureUnitPosition()
@@ -242,6 +244,8 @@ Public Class TTHorizontalDisplay
                 Me.FootMeasureUnitLabel.Visible = True
 
         End Select
+        PanelGraphics.Dispose()
+        PictureBox.Dispose()
 
     End Sub
 
@@ -264,9 +268,9 @@ Public Class TTHorizontalDisplay
                 If Not TypeOf Control Is TTDisplayValue And Not TypeOf Control Is TTHorizontalDisplay And Not TypeOf Control Is TTHistogramDisplay Then
                     If Control.CanFocus = True And Control.TabStop = True Then
                         ' This picks the first match in Controls collection order, not the lowest
-                        ' TabIndex. Only controls more than one step above this TabIndex qualify.
-                        ' For example, TabIndex 3 needs 5 or more.
-                        If Control.TabIndex > Me.TabIndex + 1 Then
+                        ' TabIndex. Only controls above this TabIndex qualify.
+                        ' For example, TabIndex 3 needs 4 or more.
+                        If Control.TabIndex > Me.TabIndex Then
                             Control.Focus()
                             Application.DoEvents()
                             Exit Sub
@@ -309,7 +313,7 @@ Public Class TTHorizontalDisplay
                 For Each Control As Control In Me.Parent.Parent.Controls
                     If Not TypeOf Control Is TTDisplayValue And Not TypeOf Control Is TTHorizontalDisplay And Not TypeOf Control Is TTHistogramDisplay Then
                         If Control.CanFocus = True And Control.TabStop = True Then
-                            If Control.TabIndex > Me.TabIndex + 1 Then
+                            If Control.TabIndex > Me.TabIndex Then
                                 Control.Focus()
                                 Application.DoEvents()
                                 Exit Sub
