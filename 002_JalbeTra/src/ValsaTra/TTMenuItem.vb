@@ -15,8 +15,8 @@ Namespace ValsaTra
         Dim MyTranslatorVar As ObroLor.RenvoNia
         ''' <summary>
         ''' The image is loaded for every item from a path relative to the current directory, which
-        ''' launching a program changes. Image.FromFile throws if the file is missing, so the
-        ''' constructor fails.
+        ''' launching a program changes until the program exits. Image.FromFile throws if the file
+        ''' is missing, so the constructor fails.
         ''' </summary>
         Dim ImageCheck As Image = Image.FromFile(IO.Path.Combine("IMG", "ok.ico"))
 
@@ -272,7 +272,11 @@ Namespace ValsaTra
                             ' E non sono entri in questo infinito loop perchè ogni item ha il suo unico ID  e va
                             ' letto in base a quest'ultimo.
                             ' Ma se in un sottoitem ha anche un assotiato exe allora deve essere eseguito.
-                            ExePath = CurrentItemSplitted(CInt(InfosOrder.EXEPATH))
+                            If CurrentItemSplitted.Length > CInt(InfosOrder.EXEPATH) Then
+                                ExePath = CurrentItemSplitted(CInt(InfosOrder.EXEPATH))
+                            Else
+                                ExePath = String.Empty
+                            End If
                             IDEntryName = CurrentItemSplitted(CInt(InfosOrder.IDEntryName))
                             ' The path and key must be copied above before this call. For an item
                             ' directly in the button's menu, PerformClick raises that menu's
@@ -280,7 +284,11 @@ Namespace ValsaTra
                             ' also raises this item's Click, which exits because the item has
                             ' drop-down items, so the program starts only once below.
                             e.ClickedItem.OwnerItem.PerformClick()
-                            ExecuteApplication()
+                            If GetItemType(CurrentItemSplitted(CInt(InfosOrder.ITEM_TYPE))) = enType.SPX_USE Then
+                                RaiseEvent ItemClicked(CurrentItemSplitted(CInt(InfosOrder.TEXT)))
+                            Else
+                                ExecuteApplication()
+                            End If
                         End If
                         Exit For
                     End If
@@ -299,6 +307,7 @@ Namespace ValsaTra
             Dim ExeWithParams() As String = Split(ExePathVar, " ")
             Dim Parameters As String
             Dim IsAParam As Boolean = False
+            Dim ExeFile As String = ExePathVar
 
             Parameters = String.Empty
             ' Parameters are split off only when the first space-separated token contains
@@ -324,23 +333,28 @@ Namespace ValsaTra
                 ' The parameters start one character after the program token, skipping the
                 ' separating space.
                 Parameters = ExePathVar.Substring(ExePathVar.IndexOf(ExeWithParams(0)) + ExeWithParams(0).Length() + 1)
-                ExePathVar = ExeWithParams(0)
+                ExeFile = ExeWithParams(0)
             Else
                 Parameters = String.Empty
             End If
             'BtnMenuItem is able to execute only one program when the selected item has no subitem.
+            Dim PrevDir As String = IO.Directory.GetCurrentDirectory()
             Try
                 Dim TheProcess As Process
                 ' Dice in cui lanciare il programma.
-                Dim ExeDir As String = IO.Path.GetDirectoryName(ExePath)
+                Dim ExeDir As String = IO.Path.GetDirectoryName(ExeFile)
                 If Not String.IsNullOrEmpty(ExeDir) Then
                     IO.Directory.SetCurrentDirectory(ExeDir)
                 End If
                 ' Qua facciamosi basta.
-                TheProcess = Process.Start(ExePathVar, Parameters)
-                TheProcess.WaitForExit()
+                TheProcess = Process.Start(ExeFile, Parameters)
+                Using TheProcess
+                    TheProcess.WaitForExit()
+                End Using
             Catch
                 MsgBox("Applicazione non esistente: " & ExePath)
+            Finally
+                IO.Directory.SetCurrentDirectory(PrevDir)
             End Try
         End Sub
 
