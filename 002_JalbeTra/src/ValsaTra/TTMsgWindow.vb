@@ -166,7 +166,7 @@ Public Class TTMsgWindow
       Return NumInfosVar
     End Get
     Set(ByVal value As Integer)
-      NumInfosVar = value
+      NumInfosVar = Math.Min(value, 4)
       Info1.Visible = False
       Info2.Visible = False
       Info3.Visible = False
@@ -717,6 +717,8 @@ Public Class TTMsgWindow
                     ReportText(i) = 1
                 End If
             Next
+            MyGraphics.Dispose()
+            aPictureBox.Dispose()
             Dim FitOneLine As Boolean = True
             ' Each info gets an equal share of the space above the buttons. For example, Esc.Top
             ' 300 with ColorBar.Height 79 leaves 221 - 20 = 201, so two infos get slots of 100
@@ -863,7 +865,9 @@ Public Class TTMsgWindow
                 End If
             Else
                 If UBoundMeasured = False Then
-                    NumLines += 1
+                    If MyGraphics.MeasureString(Msg, MsgFont).Width > Width - 20 Then
+                        NumLines += 1
+                    End If
                 Else
                     If MyGraphics.MeasureString(AccMessage + RestMessage, MsgFont).Width > Width - 20 Then
                         NumLines += 1
@@ -871,6 +875,8 @@ Public Class TTMsgWindow
                 End If
             End If
         Loop While index <> -1
+        MyGraphics.Dispose()
+        picbox.Dispose()
         Return NumLines
     End Function
 
