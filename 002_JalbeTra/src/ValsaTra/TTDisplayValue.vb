@@ -470,6 +470,8 @@ Partial Public Class TTDisplayValue
         If Me.ExpMeasureUnit.Length > 0 Then
             measureUnitExponentWidth = gr.MeasureString(Me.m_MeasureUnitExponent, Me.m_MeasureUnitExpFootFont).Width
         End If
+        gr.Dispose()
+        tmp.Dispose()
         ' Unit box width is the unit text plus the wider of exponent and foot, plus 10 px padding.
         ' For example, 30 + max(8, 12) + 10 = 52, rounded up by Ceiling.
         measureUnitWidth += Math.Max(measureUnitExponentWidth, measureUnitFootWidth) + 10

@@ -786,6 +786,8 @@ Public Class TTTemperature
         If m_MeasureUnitExponent.Length > 0 Then
             widthExp = g.MeasureString(m_MeasureUnitExponent, m_MeasureUnitExpFootFont).Width
         End If
+        g.Dispose()
+        picUnit.Dispose()
         ' The unit width is the unit text plus the wider of exponent and foot, plus 10 pixels. A
         ' 30 pixel unit with a 12 pixel exponent gives 52, right-aligned 10 pixels from the edge.
         widthUnit += (Math.Max(widthExp, widthFoot)) + 10
