@@ -457,19 +457,7 @@ Namespace CyreZo
                     CheckFile.ErrorsList(0).ErrorCode <> enErrorCode.ERR_SECTION_NOT_FOUND Then
                     AddErrorToList(CheckFile.ErrorsList(0).SectionName, CheckFile.ErrorsList(0).EntryName, CheckFile.ErrorsList(0).NumberLine, enErrorCode.ERR_CHECK_FILE, enErrorType.ERROR_TYPE, Path.GetFullPath(CheckFileNameVar))
 
-                    'cicliamo tutta la lista e chiudiamo tutti i file speciali aperti
-                    Dim lista(ListCheckFileList.Count - 1) As String
-
-                    'prendiamo tutti i file aperti
-                    ListCheckFileList.Keys.CopyTo(lista, 0)
-
-                    For i As Int32 = 0 To lista.Length - 1
-                        CType(Me.ListCheckFileList.Item(lista(i)), TTMCTCFile).CloseFile()
-                    Next
-                    If FileMCTCVar IsNot Nothing Then
-                        'chiudiamo il file mctc 
-                        FileMCTCVar.CloseFile()
-                    End If
+                    CloseSpecialFilesAndMctcIni()
 
                     Return False
                 End If
@@ -481,19 +469,7 @@ Namespace CyreZo
                     If CheckFile.ContainsErrorsOrWarnings Then
                         AddErrorToList(CheckFile.ErrorsList(0).SectionName, CheckFile.ErrorsList(0).EntryName, CheckFile.ErrorsList(0).NumberLine,
                                        enErrorCode.ERR_CHECK_FILE, enErrorType.ERROR_TYPE, Path.GetFullPath(CheckFileNameVar))
-                        'cicliamo tutta la lista e chiudiamo tutti i file speciali aperti
-                        Dim lista(ListCheckFileList.Count - 1) As String
-
-                        'prendiamo tutti i file aperti
-                        ListCheckFileList.Keys.CopyTo(lista, 0)
-
-                        For i As Int32 = 0 To lista.Length - 1
-                            CType(Me.ListCheckFileList.Item(lista(i)), TTMCTCFile).CloseFile()
-                        Next
-                        If FileMCTCVar IsNot Nothing Then
-                            'chiudiamo il file mctc 
-                            FileMCTCVar.CloseFile()
-                        End If
+                        CloseSpecialFilesAndMctcIni()
                         Return False
                     End If
                     ' Each rule is the value of one entry of the section, run in entry order.
@@ -517,7 +493,6 @@ Namespace CyreZo
             Dim nomeNumeroVariante As String
             Dim nomeNumeroVariante_MCTC_INI_VAL As String
             Dim a As Int32
-            Dim j As Int32
             Dim SectionName As String
             ' in MyFileMctcType passato per parametro è specificato il tipo di File (.MCTC - .MCTS - .MOT) che si sta verificando
             FileMctcType = MyFileMctcType
@@ -615,22 +590,7 @@ Namespace CyreZo
                 If Me.Item(SectionName).Contains(CODERROREENTRY) AndAlso Me.Item(SectionName, CODERROREENTRY).Length > 0 Then
                     Me.CodeErroreVar = Me.Item(SectionName, CODERROREENTRY)
                     AddErrorToList(enErrorCode.CODERRORE_NOT_EMPTY, enErrorType.ERROR_TYPE, Path.GetFullPath(Me.FileName))
-                    ' With no special files, Count - 1 is -1, which gives an empty array, and the
-                    ' loop does nothing. Keys are copied first so the dictionary is not enumerated
-                    ' while its files are closed.
-                    Dim lista(ListCheckFileList.Count - 1) As String
-
-                    'prendiamo tutti i file aperti
-                    ListCheckFileList.Keys.CopyTo(lista, 0)
-
-                    For i As Int32 = 0 To lista.Length - 1
-                        ' Every value in the list must be a TTMCTCFile, or the CType throws.
-                        CType(Me.ListCheckFileList.Item(lista(i)), TTMCTCFile).CloseFile()
-                    Next
-                    If FileMCTCVar IsNot Nothing Then
-                        'chiudiamo il file mctc 
-                        FileMCTCVar.CloseFile()
-                    End If
+                    CloseSpecialFilesAndMctcIni()
 
                     'Non posso andare avanti con il 
                     'il check di tutti i dati
@@ -669,18 +629,7 @@ Namespace CyreZo
             'verifichiamo il livello di errori se dopo il controllo dei valori numerici
             'riga per riga
             If Me.ContainsErrorsOrWarnings() Then
-                Dim lista(ListCheckFileList.Count - 1) As String
-
-                'prendiamo tutti i file aperti
-                ListCheckFileList.Keys.CopyTo(lista, 0)
-
-                For i As Int32 = 0 To lista.Length - 1
-                    CType(Me.ListCheckFileList.Item(lista(i)), TTMCTCFile).CloseFile()
-                Next
-                If FileMCTCVar IsNot Nothing Then
-                    'chiudiamo il file mctc 
-                    FileMCTCVar.CloseFile()
-                End If
+                CloseSpecialFilesAndMctcIni()
                 Return
             End If
 
@@ -695,20 +644,29 @@ Namespace CyreZo
 
             End If
 
-            Dim listCheck(ListCheckFileList.Count - 1) As String
+            CloseSpecialFilesAndMctcIni()
+
+        End Sub
+
+        ''' <summary>
+        ''' Closes every special check file and mctc.ini. With no special files, Count - 1 is -1,
+        ''' which gives an empty array, and the loop does nothing. Keys are copied first so the
+        ''' dictionary is not enumerated while its files are closed; every value must be a
+        ''' TTMCTCFile, or the CType throws.
+        ''' </summary>
+        Private Sub CloseSpecialFilesAndMctcIni()
+            Dim lista(ListCheckFileList.Count - 1) As String
 
             'prendiamo tutti i file aperti
-            ListCheckFileList.Keys.CopyTo(listCheck, 0)
+            ListCheckFileList.Keys.CopyTo(lista, 0)
 
-            For j = 0 To listCheck.Length - 1
-                CType(Me.ListCheckFileList.Item(listCheck(j)), TTMCTCFile).CloseFile()
+            For i As Int32 = 0 To lista.Length - 1
+                CType(Me.ListCheckFileList.Item(lista(i)), TTMCTCFile).CloseFile()
             Next
-
             If FileMCTCVar IsNot Nothing Then
                 'chiudiamo il file mctc 
                 FileMCTCVar.CloseFile()
             End If
-
         End Sub
 
 #Region "PROPRIETA'"
