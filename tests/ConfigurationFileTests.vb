@@ -68,6 +68,11 @@ Public Class ConfigurationFileTests
         Dim text As String = File.ReadAllText(f)
         Assert.Contains("Lang=ENG" & vbCrLf, text)
         Assert.DoesNotContain("Extra", text)
+
+        ' A model entry without its ";" fields is a faulty model.
+        Dim broken As New TTConfigurationFile(Write("g.ini", "[Main]" & vbLf & "Name=Mine" & vbLf), Write("b.mdl", "[Main]" & vbLf & "Name=S" & vbLf))
+        broken.ReadFromFile()
+        Assert.Contains(TTErrorClass.enErrorCode.ERR_INI_MODEL_FILE, MctcFiles.Codes(broken))
     End Sub
 
     <Fact>

@@ -133,11 +133,29 @@ Public Class DisplayTests
         Run(Sub() rpm.CharDecimalSeparator = ","c)
         Run(Sub() rpm.Value = "12.5")
         Run(Sub() rpm.CharDecimalSeparator = "."c)
+        ' Where the culture writes a decimal comma, 999,5 is under the maximum: the value itself is
+        ' drawn, not the text for past the maximum.
+        Run(Sub()
+                Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+                Try
+                    Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("it-IT")
+                    rpm.Value = "999,5"
+                    Dim drawn As Integer = Count(Paint(rpm), Color.White)
+                    rpm.ValueToShowAfterMaximum = "MAX"
+                    Assert.Equal(drawn, Count(Paint(rpm), Color.White))
+                Finally
+                    Threading.Thread.CurrentThread.CurrentCulture = culture
+                    rpm.ValueToShowAfterMaximum = ""
+                End Try
+            End Sub)
 
         Run(Sub()
                 rpm.CanBeManual = True
                 rpm.PerformClick()
                 Dim box As TextBox = rpm.Controls.OfType(Of TextBox).Single()
+                ' The box lies in the control, from its middle across.
+                Assert.InRange(box.Left, rpm.Width \ 2 - 1, rpm.Width \ 2 + 1)
+                Assert.InRange(box.Top, rpm.Height \ 4 - 1, rpm.Height \ 4 + 1)
                 box.Text = "700"
                 rpm.GetType().GetMethod("inputValue_EditKeyPressed", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(rpm, {box, New KeyPressEventArgs(ChrW(13))})
             End Sub)
@@ -156,8 +174,20 @@ Public Class DisplayTests
         Assert.Equal(0, Count(nok, Color.LimeGreen))
         Assert.True(Count(nok, Color.Red) > 50)
         Run(Sub() t.CharDecimalSeparator = ","c)
+        ' A number written with another separator is refused: the reading and its state stay.
+        Run(Sub() t.Value = "95.5")
+        Assert.Equal("90", t.Value)
+        Assert.True(Count(Paint(t), Color.Red) > 50)
         Run(Sub() t.Value = "70,5")
         Assert.True(Count(Paint(t), Color.LimeGreen) > 50)
+        Run(Sub()
+                t.CanBeManual = True
+                t.PerformClick()
+                Dim box As TextBox = t.Controls.OfType(Of TextBox).Single()
+                Assert.InRange(box.Left, CInt(t.Width / 2.2) - 1, CInt(t.Width / 2.2) + 1)
+                Assert.InRange(box.Top, t.Height \ 4 - 1, t.Height \ 4 + 1)
+                box.Dispose()
+            End Sub)
     End Sub
 
     <Fact>

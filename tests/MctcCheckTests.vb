@@ -59,6 +59,10 @@ Public Class MctcCheckTests
         Dim rules As String = Path.Combine(w.CheckDir, "Check_a.pr2")
         File.WriteAllText(rules, File.ReadAllText(rules).Replace("Note=0,F,0,30,0", "Note=0,F,0,30,0" & vbCrLf & "Motore=0,F,0,20,0").Replace("1=DatiLibrettoVeicolo-Note", "1=DatiLibrettoVeicolo-Note" & vbCrLf & "3=DatiLibrettoVeicolo-Motore"))
         Assert.Empty(ReadPr2())
+        ' ABS_DIFF_MAGGIORE: the year must lie more than 5 from 2000.
+        File.WriteAllText(rules, File.ReadAllText(rules).Replace("1=Prenotazione-DataPrenotazione-TODAY", "1=Prenotazione-DataPrenotazione-TODAY" & vbCrLf & "2=DatiLibrettoVeicolo-Anno-([,Prenotazione,Linea,N][UGUALE][1])[CONFRONTO](ABS_DIFF_MAGGIORE{2000;5})"))
+        Assert.Equal({Code.ERR_MCTC_VALUE_FORMAT_SPECIAL_CHECK}, ReadPr2())
+        Assert.Empty(ReadPr2("Anno=2010"))
     End Sub
 
     <Fact>

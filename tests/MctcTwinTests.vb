@@ -155,6 +155,14 @@ Public Class MctcTwinTests
         Dim back As New TTAc2File(ac2, w.CheckDir, "1", w.MctcIni)
         back.ReadFromFile()
         Assert.Empty(MctcFiles.Codes(back))
+        ' A booking is saved too.
+        Dim pr2 As String = w.Write(".pr2")
+        Dim booking As New TTViewFileMCTC(pr2, w.CheckDir, w.MctcIni, TTVehicle.enVehicleType.LIGHT_VEHICLE)
+        Assert.True(booking.CanModify)
+        booking.CreateDataEntry("Colore")
+        booking.SetNewValue("ROSSO")
+        booking.WriteToFileAndClose()
+        Assert.Contains("Colore=ROSSO" & vbCrLf, File.ReadAllText(pr2))
 
         ' A type-Q entry lists the constants C1..Cn of its mctc.ini section.
         MctcFiles.Save(w.MctcIni, "[IdentificazioneProtocollo]|Data=01012020|[Colori]|NumeroCostanti=2|C1=BIANCO|C2=ROSSO|")

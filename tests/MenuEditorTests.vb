@@ -58,7 +58,7 @@ Public Class MenuEditorTests
     <Fact>
     Public Sub L10_TilesStartTheirProgramOrOpenAMenuAndKeepTheChoice()
         Dim ini As String = Lines("menu.ini", "[Single]", "Info=SPX|Single|Item1", "ImgPath=", "Item1=SPX|Only|" & Script("only"),
-            "[Tools]", "Info=SPX|Tools|", "ImgPath=", "Item1=SPX_USE|Notes", "Item2=SPX|Second|" & Script("second"), "Item3=SPX_USE|Help")
+            "[Tools]", "Info=SPX|1300|", "ImgPath=", "Item1=SPX_USE|Notes", "Item2=SPX|Second|" & Script("second"), "Item3=SPX_USE|Help")
         Dim cfg As New TTConfigurationFile(ini)
         cfg.ReadFromFile()
         ' The menu items load IMG/ok.ico from the working folder, the library's folder.
@@ -69,11 +69,11 @@ Public Class MenuEditorTests
         Try
             Run(Sub()
                     Dim one As New TTButtonMenu("Single", cfg, New RenvoNia(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MsgJalbeTra.ENG")))
-                    Dim tools As New TTButtonMenu("Tools", cfg, Nothing)
+                    Dim tools As New TTButtonMenu("Tools", cfg, New RenvoNia(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MsgJalbeTra.ENG")))
                     Dim f As Form = Stage("L10", New Size(1100, 560), one, tools)
                     Assert.Equal(one.Top, tools.Top)
                     Assert.Equal(one.Left + 205, tools.Left)
-                    Assert.Equal({"Single", "Tools"}, {one.Text, tools.Text})
+                    Assert.Equal({"Single", "No vehicles found"}, {one.Text, tools.Text})
 
                     one.PerformClick()
                     Assert.Equal("only", Ran())
@@ -85,7 +85,8 @@ Public Class MenuEditorTests
                     Shot(f, "L10-menu")
                     Choose(menu, 1)
                     Assert.Equal("only second", Ran())
-                    Assert.Equal("SPX|Tools|Item2", cfg("Tools", "Info"))
+                    ' The message ID is kept, not its translation.
+                    Assert.Equal("SPX|1300|Item2", cfg("Tools", "Info"))
                     Choose(menu, 0)
                     Choose(menu, 2)
                     Assert.Equal({"Notes", "Help"}, used.ToArray())
@@ -123,6 +124,11 @@ Public Class MenuEditorTests
                 Dim f As Form = Stage("L11", New Size(720, 520), list)
                 list.LoadGenericFileListView(ini)
                 Assert.Equal({"Main", "Name", "Port", "Mode", "Demo"}, list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
+                ' A section row has no value cell: neither a click on the value column nor Enter opens the editor on it.
+                Assert.False(EditRow(list, "Main").Visible)
+                list.Items(0).Selected = True
+                GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(list, {New KeyPressEventArgs(ChrW(13))})
+                Assert.False(EditRow(list, "Main").Visible)
                 Dim combo As ComboBox = EditRow(list, "Port")
                 Assert.True(combo.Visible)
                 Assert.Equal({"1", "2"}, combo.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray())
@@ -153,6 +159,10 @@ Public Class MenuEditorTests
                 Shot(f, "L11-ac2")
                 Assert.Contains(list.SaveAllData().Cast(Of TTErrorClass), Function(e) e.ErrorCode = TTErrorClass.enErrorCode.ERR_MCTC_VALUE_FORMAT AndAlso e.EntryName = "Colore")
                 list.CloseFile()
+                ' A result file shown without its check folder is kept.
+                Dim result As String = MctcFiles.Save(Path.Combine(w.Root, "r.res"), MctcFiles.Text(".acc"))
+                NewList().LoadAccFileListView(result, "", "", TTVehicle.enVehicleType.LIGHT_VEHICLE)
+                Assert.True(File.Exists(result))
                 f.Close()
             End Sub)
     End Sub
@@ -207,6 +217,19 @@ Public Class MenuEditorTests
                 Assert.Equal(TTDeviceConfig.LEVEL_PASSWORD.PWD_SECOND_LEVEL, CType(bench.PasswordLevel, TTDeviceConfig.LEVEL_PASSWORD))
                 Part(Of RadioButton)(bench, "RdBtn1").Checked = True
                 bench.SaveDeviceConfigurations()
+                ' A column shows at most its five buttons.
+                Dim six As New Specialized.StringCollection From {"A", "B", "C", "D", "E", "F"}
+                bench.Text_ForRdBtnDevices = six
+                bench.Text_ForRdBtnColumn2 = six
+                Assert.Equal("E", Part(Of RadioButton)(bench, "RdBtn5").Text)
+                f.Close()
+            End Sub)
+        ' Without its test file, a click on the language label changes nothing.
+        Run(Sub()
+                Dim bare As New TTDeviceConfig With {.FullPathName_TestCfgFile = Path.Combine(dir, "none.cfg"), .FullPath_TxtDirectory = txt, .ApplicationName_WithoutExt = "Bench"}
+                Dim f As Form = Stage("L12-bare", New Size(bare.Width, bare.Height), bare)
+                bare.LoadDeviceConfig()
+                GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Part(Of Label)(bare, "LblLanguage"), {EventArgs.Empty})
                 f.Close()
             End Sub)
         Assert.Equal({True}, saved.ToArray())

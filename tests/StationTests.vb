@@ -126,6 +126,9 @@ Public Class StationTests
     Public Sub A7_ResultFinishesTheOrderOfTheStationThatStarted()
         AddOrder("5002")
         Listed(st.Ac788, "5002", "New")
+        ' A result whose name the host can't read counts as a failed attempt, and the station goes on.
+        Result(st.Ac788, "5002.xml")
+        Assert.True(WaitFor(Function() File.Exists(Path.Combine(fx.Work, "5002.xml"))))
         Assert.True(Answers(st.Ac788, Sub() st.Ac788.Command("start 5002/1"), "AC788#W#ASASERVICE#OK#START"))
         Assert.True(Answers(st.Ac788, Sub() Result(st.Ac788, "5002_1_Y_AsanetResult.xml"), "AC788#W#SE#5002_1_Y_AsanetResult.xml#OK"))
         Assert.Contains("<OrderState>Finished</OrderState>", fx.Answer("5002_1"))

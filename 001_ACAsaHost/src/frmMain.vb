@@ -401,8 +401,8 @@ Public Class frmMain
             Try
                 ' Result file names are expected as order_pos_result_..., e.g.
                 ' "4711_2_Y_AsanetResult.xml" gives order "4711", pos 2 and result "Y". A name
-                ' with fewer than three parts, or a pos that is not numeric, raises an exception
-                ' that is not one of the two caught below, so it reaches the caller.
+                ' with fewer than three parts, or a pos that is not numeric, returns False like any
+                ' other failed attempt.
                 Dim arr As String() = resultFile.Split("_")
                 string_name = arr(0)
                 position = arr(1)
@@ -434,6 +434,10 @@ Public Class frmMain
             Catch ex As AwnClient.AwnWrongStateException
                 Return False
             Catch ex As AwnClient.AwnInvalidIndexException
+                Return False
+            Catch ex As IndexOutOfRangeException
+                Return False
+            Catch ex As InvalidCastException
                 Return False
             End Try
         Else

@@ -148,6 +148,7 @@ Partial Friend Class MsgWindow
                 If Not Me.myTranslator Is Nothing Then
                     LisText.Add(Me.myTranslator.TranslateMessage("0411"))
                     LisText.Add(Me.myTranslator.TranslateMessage("0410"))
+                    Me.ButtonsText = LisText
                 End If
                 Me.SelectedButton = 1
                 Me.Height = Me.Height + 100

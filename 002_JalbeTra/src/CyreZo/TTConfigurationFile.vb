@@ -519,7 +519,7 @@ Namespace CyreZo
             ' C.
             StrArray = FieldValue.Split(Separator)
             'SE.NON.TROVO PIU' DI UN ; DOPO IL TIPO ALLORA PER IL FIELD UNA AMBIGUITA
-            If StrArray.Length > 1 Then TmpValue.TypeValue = StrArray(0)
+            If StrArray.Length > 1 Then TmpValue.TypeValue = StrArray(0) Else Return False
             ' Exactly "Type;;", with the last two fields empty, means any value is allowed, with
             ' an empty default.
             If StrArray.Length = 3 Then

@@ -853,7 +853,7 @@ Namespace CyreZo
                                                    enTypeValue.CONFRONTO)
                                 End If
 
-                            Case ABS_DIFF_MINORE_UGUALE
+                            Case ABS_DIFF_MAGGIORE
                                 If Not Value.Equals(String.Empty) Then
                                     Dim posPointValue, posPointCheck As Integer
                                     Dim CompareValuesDouble, valueDouble, differenceDouble As Double

@@ -125,7 +125,7 @@ Namespace CyreZo
                 Case Else
                     'Valido con e senza Check file
                     If CheckFileDir.Length = 0 Then
-                        FileMCTC = New TTResultFile(FileName)
+                        FileMCTC = New TTResultFile(FileName, CheckFileDir, TipoVeicolo)
                     Else
                         CanModifyVar = True
                         If SpecialFileCheckPathVar.Length = 0 Then
@@ -278,8 +278,8 @@ Namespace CyreZo
         ''' Scrive i dati contenuti nel file e successivamente lo chiude, liberando le risorse
         ''' </summary>
         Public Sub WriteToFileAndClose()
-            ' Saving comes before any close. WriteToFile writes only ACC and AC2 files and the ACC
-            ' alias, so other kinds are closed without being written.
+            ' Saving comes before any close. WriteToFile writes only ACC, AC2, PRE and PR2 files and
+            ' the ACC alias, so other kinds are closed without being written.
             WriteToFile()
 
             Dim ExtFile As String = ExtensionFile.ToUpper
@@ -323,7 +323,9 @@ Namespace CyreZo
                         CType(AliasAccFileMCTC, TTAc1File).WriteToFile()
                     End If
                 Case PRE
+                    CType(FileMCTC, TTPr1File).WriteToFile()
                 Case PR2
+                    CType(FileMCTC, TTPr2File).WriteToFile()
             End Select
         End Sub
 

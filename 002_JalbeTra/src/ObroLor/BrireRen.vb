@@ -294,7 +294,8 @@ Namespace ObroLor
 
 		Private Sub TrkBar_Scroll(ByVal sender As Object, ByVal e As EventArgs) Handles TrkBar.Scroll
 			' The slider Maximum follows the width, not the number of stored readings, so it is
-			' pulled back to the last recorded index.
+			' pulled back to the last recorded index. Before the first reading there is nothing to show.
+			If GraphValue Is Nothing Then Exit Sub
 			If Me.TrkBar.Value >= GraphValue.Length Then
 				Me.TrkBar.Value = Me.GraphValue.Length - 1
 			End If

@@ -449,12 +449,13 @@ Namespace ValsaTra
                 BtnTypeString = TTButtonMenu.USER
             End If
 
-            ' This rewrites INFO as "type|Text|DefaultEntry" in InfosOrder order. The type string
-            ' is USER or SPX, so GetBtnType reads it back. DefaultEntry holds an entry key, which
-            ' the constructor looks up again.
+            ' This rewrites INFO as "type|ID|DefaultEntry" in InfosOrder order. The type string
+            ' is USER or SPX, so GetBtnType reads it back. ID is the text or message ID as read,
+            ' not its translation. DefaultEntry holds an entry key, which the constructor looks up
+            ' again.
             ConfigurationFile(SectionName, INFO) = BtnTypeString & _
                                                     FIELD_SEPARATOR & _
-                                                    Text & _
+                                                    ID & _
                                                     FIELD_SEPARATOR & _
                                                     DefaultEntry
         End Sub

@@ -575,12 +575,13 @@ Public Class TTDeviceConfig
         Set(ByVal value As Integer)
             If value > 5 Then
                 Me.NumOfDevicesVar = 5
+            Else
+                Me.NumOfDevicesVar = value
             End If
-            Me.NumOfDevicesVar = value
             If value = 0 Then
                 Me.PanelDevices.Visible = False
             Else
-                SetNumOfRdBtn(1, value)
+                SetNumOfRdBtn(1, Me.NumOfDevicesVar)
             End If
         End Set
     End Property
@@ -642,7 +643,7 @@ Public Class TTDeviceConfig
             If value = 0 Then
                 PanelType1.Visible = False
             Else
-                SetNumOfRdBtn(2, value)
+                SetNumOfRdBtn(2, NumOfRadioButtonColumn2_Var)
             End If
         End Set
     End Property
@@ -660,7 +661,7 @@ Public Class TTDeviceConfig
             If value = 0 Then
                 PanelType2.Visible = False
             Else
-                SetNumOfRdBtn(3, value)
+                SetNumOfRdBtn(3, NumOfRadioButtonColumn3_Var)
             End If
         End Set
     End Property
@@ -1314,6 +1315,7 @@ Public Class TTDeviceConfig
     End Sub
 
     Private Sub LblLanguage_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LblLanguage.Click
+        If SPecialFile Is Nothing Then Exit Sub
         CmbLanguage.SelectedIndex = CmbLanguage.Items.IndexOf(Me.SPecialFile.GetNameLanguageFromAcronym(Acron_ApplicationLanguageSelected))
     End Sub
     Private Sub CmbProcedure_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmbProcedure.SelectedIndexChanged

@@ -370,12 +370,13 @@ Public Class TTEditListView
                 If Me.ComboToShowColumn1.Visible Then
                     Me.MemorizedValue()
                 Else
-                    If Me.MyList.SelectedItems.Count > 0 Then
+                    ' Only a row that has the editable cell opens the editor, so Enter does nothing
+                    ' on a section row or when no editable column is set.
+                    If Me.MyList.SelectedItems.Count > 0 AndAlso Me.ModificableColumn > 0 AndAlso _
+                       Me.MyList.SelectedItems.Item(0).SubItems.Count >= Me.ModificableColumn Then
                         Me.SelectedItem = Me.MyList.SelectedItems.Item(0)
 
                         Dim GoTo_i_LeftPos As Integer
-                        ' This needs ModificableColumn to be at least 1, because it indexes the
-                        ' cell at ModificableColumn - 1.
                         GoTo_i_LeftPos = SelectedItem.SubItems(Me.ModificableColumn - 1).Bounds.X
                         Me.ShowCombo(GoTo_i_LeftPos)
                     End If
@@ -579,7 +580,8 @@ Public Class TTEditListView
         End If
 
         If ModificableColumnVar > 0 Then
-            If SelectedItem Is Nothing Then
+            ' A section row has no value cell to edit.
+            If SelectedItem Is Nothing OrElse SelectedItem.SubItems.Count < ModificableColumnVar Then
                 ComboToShowColumn1.Visible = False
                 Exit Sub
             End If
@@ -858,8 +860,8 @@ Public Class TTEditListView
     Private Function ReloadValueFromFile() As Boolean
 
         ' A False return vetoes the editor. CanModify defaults to False, so nothing can be edited
-        ' after LoadAccFileListView until it is set to True. Header rows and NotModifyEntries
-        ' entries are refused here too.
+        ' after LoadAccFileListView until it is set to True. Header rows, NotModifyEntries
+        ' entries and a file that can't be modified are refused here too.
         If Not CanModify Then Return False
 
         Me.PredefinedValues.Clear()
@@ -899,6 +901,8 @@ Public Class TTEditListView
                     LoadData(Entry, Value)
                     Me.Refresh()
                 End If
+            Else
+                Return False
             End If
         End If
 

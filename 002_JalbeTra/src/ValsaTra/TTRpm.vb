@@ -547,8 +547,8 @@ Public Property MeasureUnitExpFootFont() As Font
 
             Dim inputValue As TextBox = New TextBox
             inputValue.Font = New Font(Me.ValueFont.Name, Me.Size.Height / 3.3F, Me.ValueFont.Style)
-            inputValue.Top = CInt(Me.Top + Me.Size.Height / 4.0)
-            inputValue.Left = CInt(Me.Left + Me.Size.Width / 2.0)
+            inputValue.Top = CInt(Me.Size.Height / 4.0)
+            inputValue.Left = CInt(Me.Size.Width / 2.0)
             inputValue.Width = CType((Me.Size.Width * 0.45), Integer)
             inputValue.TextAlign = HorizontalAlignment.Center
             AddHandler inputValue.LostFocus, AddressOf inputValue_LostFocus
@@ -712,7 +712,7 @@ Public Property MeasureUnitExpFootFont() As Font
         ' Maximum as 0. This number only decides whether the replacement texts are drawn.
         Double.TryParse(m_value.Replace(previousseparator, Threading.Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalSeparator.Chars(0)),
                         Globalization.NumberStyles.Any,
-                        System.Globalization.NumberFormatInfo.InvariantInfo,
+                        System.Globalization.NumberFormatInfo.CurrentInfo,
                         dValue)
 
         'gestione paint del valore

@@ -185,7 +185,10 @@ Public Class TTTemperature
                 'CONTRALLO CHE NELLA STRINGA CI SIA UN VALORE NUMERICO
                 For i As Integer = 0 To value.Length - 1
                     'se trova un carattere diverso dal +/- e dal separatore decimale interrompe (non è un numero!)
-                    If value(i) <> "-" And value(i) <> m_decimalSeparator Then
+                    ' Digits and the separators are part of a number too: a number written with
+                    ' another separator is not stored here but refused by the checks below.
+                    If Not Char.IsDigit(value(i)) AndAlso value(i) <> "-" And value(i) <> m_decimalSeparator AndAlso
+                       value(i) <> cultureNumberFormat AndAlso value(i) <> "."c Then
                         m_value = value
                         valueD = 0
                         Exit For
@@ -627,8 +630,8 @@ Public Class TTTemperature
             ' Sizes follow the control. At the designer size of 294 x 113 the font is about 34
             ' points and the box is 132 pixels wide.
             inputValue.Font = New Font(ValueFont.Name, CType(Height / 3.3F, Single), ValueFont.Style)
-            inputValue.Top = CInt(Me.Top + (Size.Height / 4.0F))
-            inputValue.Left = CInt(Me.Left + (Me.Width / 2.2F))
+            inputValue.Top = CInt(Size.Height / 4.0F)
+            inputValue.Left = CInt(Me.Width / 2.2F)
             inputValue.Width = CInt(Me.Width * 0.45F)
             inputValue.TextAlign = HorizontalAlignment.Center
             AddHandler inputValue.LostFocus, AddressOf inputValue_LostFocus
