@@ -68,8 +68,9 @@ Public Class MenuEditorTests
         AddHandler TTButtonMenu.UserItemClicked, onUse
         Try
             Run(Sub()
-                    Dim one As New TTButtonMenu("Single", cfg, New RenvoNia(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MsgJalbeTra.ENG")))
-                    Dim tools As New TTButtonMenu("Tools", cfg, New RenvoNia(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MsgJalbeTra.ENG")))
+                    Dim english As New RenvoNia(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MsgJalbeTra.ENG"))
+                    Dim one As New TTButtonMenu("Single", cfg, english)
+                    Dim tools As New TTButtonMenu("Tools", cfg, english)
                     Dim f As Form = Stage("L10", New Size(1100, 560), one, tools)
                     Assert.Equal(one.Top, tools.Top)
                     Assert.Equal(one.Left + 205, tools.Left)
@@ -125,11 +126,12 @@ Public Class MenuEditorTests
                 list.LoadGenericFileListView(ini)
                 Assert.Equal({"Main", "Name", "Port", "Mode", "Demo"}, list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
                 ' A section row has no value cell: neither a click on the value column nor Enter opens the editor on it.
-                Assert.False(EditRow(list, "Main").Visible)
+                Dim combo As ComboBox = EditRow(list, "Main")
+                Assert.False(combo.Visible)
                 list.Items(0).Selected = True
                 GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(list, {New KeyPressEventArgs(ChrW(13))})
-                Assert.False(EditRow(list, "Main").Visible)
-                Dim combo As ComboBox = EditRow(list, "Port")
+                Assert.False(combo.Visible)
+                combo = EditRow(list, "Port")
                 Assert.True(combo.Visible)
                 Assert.Equal({"1", "2"}, combo.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray())
                 combo.Text = "2"
