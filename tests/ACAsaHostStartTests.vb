@@ -54,7 +54,8 @@ Public Class ACAsaHostStartTests
         Assert.Equal(lines.Length, rows)
 
         Dim added As String = Path.Combine(fx.Dms, "4799_3.xml")
-        File.WriteAllText(added, File.ReadAllText(Path.Combine(fx.Dms, "4711_1.xml")).Replace("4711", "4799").Replace("<Pos>1<", "<Pos>3<"))
+        File.WriteAllText(added & ".new", File.ReadAllText(Path.Combine(fx.Dms, "4711_1.xml")).Replace("4711", "4799").Replace("<Pos>1<", "<Pos>3<"))
+        File.Move(added & ".new", added)
         Assert.True(WaitFor(Function() fx.Lines().Any(Function(l) l.Contains(";4799;3;New;"))))
         File.Delete(added)
         Assert.True(WaitFor(Function() Not fx.Lines().Any(Function(l) l.Contains(";4799;"))))
