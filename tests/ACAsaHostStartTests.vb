@@ -80,6 +80,8 @@ Public Class ACAsaHostStartTests
     <Fact>
     Public Sub A9_MinimizeHidesToTheTrayAndDoubleClickShows()
         Run(Sub() fx.Host.Activate())
+        ' Minimized once it is the active window, as under a user's click: an activation still on its way would restore it.
+        Assert.True(WaitFor(Function() Form.ActiveForm Is fx.Host))
         Press(fx.Host, "Button2")
         Assert.True(WaitFor(Function() Not fx.Host.Visible))
         Dim handler = GetType(frmMain).GetMethod("NotifyIcon1_MouseDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
