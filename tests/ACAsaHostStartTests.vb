@@ -53,11 +53,9 @@ Public Class ACAsaHostStartTests
         Dim rows As Integer = Run(Function() CType(fx.Host.DataGrid1.DataSource, DataTable).Rows.Count)
         Assert.Equal(lines.Length, rows)
 
-        Dim added As String = Path.Combine(fx.Dms, "4799_3.xml")
-        File.WriteAllText(added & ".new", File.ReadAllText(Path.Combine(fx.Dms, "4711_1.xml")).Replace("4711", "4799").Replace("<Pos>1<", "<Pos>3<"))
-        File.Move(added & ".new", added)
+        fx.PutOrder("4799_3.xml", File.ReadAllText(Path.Combine(fx.Dms, "4711_1.xml")).Replace("4711", "4799").Replace("<Pos>1<", "<Pos>3<"))
         Assert.True(WaitFor(Function() fx.Lines().Any(Function(l) l.Contains(";4799;3;New;"))))
-        File.Delete(added)
+        File.Delete(Path.Combine(fx.Dms, "4799_3.xml"))
         Assert.True(WaitFor(Function() Not fx.Lines().Any(Function(l) l.Contains(";4799;"))))
     End Sub
 

@@ -38,6 +38,13 @@ Public Class HostFixture
         End Try
     End Function
 
+    ''' <summary>Puts an order file into the DMS folder. It is written aside and moved in, as the client
+    ''' may open a new order file before the writer has it.</summary>
+    Public Sub PutOrder(name As String, text As String)
+        File.WriteAllText(Path.Combine(Dms, name & ".new"), text)
+        File.Move(Path.Combine(Dms, name & ".new"), Path.Combine(Dms, name))
+    End Sub
+
     Public Function Answer(order As String) As String
         Dim f As String = Path.Combine(Dms, "Answers", order & ".xml")
         Return If(File.Exists(f), File.ReadAllText(f), "")

@@ -56,10 +56,7 @@ Public Class StationTests
     End Function
 
     Private Sub AddOrder(order As String)
-        ' Written aside and moved in, as the client may open a new order file before the writer has it.
-        Dim file As String = Path.Combine(fx.Dms, order & "_1.xml")
-        IO.File.WriteAllText(file & ".new", "<AwnSend><Order>" & order & "</Order><Pos>1</Pos><LicensePlate>X-" & order & "</LicensePlate><AwnOrder><OrderState>New</OrderState></AwnOrder></AwnSend>")
-        IO.File.Move(file & ".new", file)
+        fx.PutOrder(order & "_1.xml", "<AwnSend><Order>" & order & "</Order><Pos>1</Pos><LicensePlate>X-" & order & "</LicensePlate><AwnOrder><OrderState>New</OrderState></AwnOrder></AwnSend>")
         Assert.True(WaitFor(Function() fx.Lines().Any(Function(l) l.Contains(";" & order & ";1;"))))
     End Sub
 
