@@ -62,10 +62,20 @@ Public Class StationTests
 
     ''' <summary>The station asks for the order list and has it, with the order in the state given.</summary>
     Private Sub Listed(s As Station, order As String, state As String)
+        ' The host takes what it reads at once as one message, so a command goes once the host has taken
+        ' the confirmation of the last list it sent: before the request, of the list it pushes with the
+        ' order, if the station has had one; after it, of the answer. The host clears the flag on its UI
+        ' thread right after sending, and the flag is read there too, so a list that has come counts.
+        Dim taken As Func(Of Boolean) = Function() Station_TCP.Any(Function(t) t IsNot Nothing AndAlso t.stazione.SerialNumber = s.Serial AndAlso t.AsanetFileReceived)
+        Assert.True(WaitFor(Function() s.OrderList Is Nothing OrElse s.OrderList.Contains(";" & order & ";1;") AndAlso taken()))
+        Dim mark As Integer = s.Received.Count
         s.Command("list")
-        Assert.True(WaitFor(Function() s.OrderList IsNot Nothing AndAlso s.OrderList.Contains(";" & order & ";1;" & state & ";")))
-        ' The host takes what it reads at once as one message: the next command waits for it to take the confirmation.
-        Assert.True(WaitFor(Function() Station_TCP.Any(Function(t) t IsNot Nothing AndAlso t.stazione.SerialNumber = s.Serial AndAlso t.AsanetFileReceived)))
+        Assert.True(WaitFor(Function()
+                                SyncLock s.Received
+                                    Return s.Received.Skip(mark).Any(Function(m) m.StartsWith(s.StationType & "#W#ASALIST#I#")) AndAlso taken()
+                                End SyncLock
+                            End Function))
+        Assert.Contains(";" & order & ";1;" & state & ";", s.OrderList)
     End Sub
 
     Private Sub Result(s As Station, name As String)
