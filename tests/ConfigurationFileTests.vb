@@ -115,6 +115,12 @@ Public Class ConfigurationFileTests
         Dim noDat As New TTConfigurationFile(Write("f.ini", "[Main]" & vbLf), model, Path.Combine(dir, "none.dat"))
         noDat.ReadFromFile()
         Assert.Equal("Bench", noDat("Main", "Name"))
+
+        ' A four-digit-year date takes the target's separators, with no format letters in it.
+        File.WriteAllText(dat, DaldaRexLine("first", 17) & vbCrLf & DaldaRexLine("31122025", 201) & vbCrLf)
+        Dim dated As New TTConfigurationFile(Write("i.ini", "[Main]" & vbLf), Write("d.mdl", "[Main]" & vbLf & "Day=S;Default:none;ALL_OTHER_VALUES;" & vbLf & "[Config_Dat]" & vbLf & "1=Main-Day-1-([0,8,ddMMyyyy])[DIVENTA][dd/MM/yy]" & vbLf), dat)
+        dated.ReadFromFile()
+        Assert.StartsWith("31/12/", dated("Main", "Day"))
     End Sub
 
     <Fact>

@@ -84,6 +84,15 @@ Public Class DisplayTests
                 d.Width += 1
             End Sub)
         Assert.Equal(Count(bmp, Color.White), Count(Paint(d), Color.White))
+        ' A larger unit or exponent font set afterwards widens the unit box at once.
+        Dim widths As Integer() = Run(Function()
+                                          Dim before As Integer = Member(Of Rectangle)(d, "recUnit").Width
+                                          d.MeasureUnitFont = New Font("Arial", 28, FontStyle.Bold)
+                                          Dim unit As Integer = Member(Of Rectangle)(d, "recUnit").Width
+                                          d.ExpMeasureUnitFont = New Font("Arial", 24, FontStyle.Bold)
+                                          Return {before, unit, Member(Of Rectangle)(d, "recUnit").Width}
+                                      End Function)
+        Assert.True(widths(1) > widths(0) AndAlso widths(2) > widths(1))
     End Sub
 
     <Fact>
@@ -204,6 +213,15 @@ Public Class DisplayTests
         Dim at85 As Integer = Count(Paint(tacho), Color.Red)
         Run(Sub() tacho.Value = "19")
         Assert.True(Count(Paint(tacho), Color.Red) > at85)
+        ' The ring starts at the minimum, and a value with decimals is drawn too.
+        Run(Sub()
+                tacho.MaximumValue = "100"
+                tacho.MinimumValue = "50"
+                tacho.Value = "50"
+            End Sub)
+        Assert.Equal(0, Count(Paint(tacho), Color.Red))
+        Run(Sub() tacho.Value = "75.5")
+        Assert.True(Count(Paint(tacho), Color.Red) > 0)
     End Sub
 
     <Fact>

@@ -138,6 +138,18 @@ Public Class MenuEditorTests
                 GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(list, {New KeyPressEventArgs(ChrW(13))})
                 Assert.False(combo.Visible)
                 Assert.Empty(list.SaveAllData().Cast(Of TTErrorClass))
+                ' A row a caller adds has a cell in each column. Past a hundred rows and a resize, the wheel still reaches the last ones.
+                For i = 1 To 120
+                    list.ItemsAdd("Row" & i)
+                Next
+                Assert.Equal(3, list.Items(list.Items.Count - 1).SubItems.Count)
+                list.Height -= 10
+                Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+                Dim rows As ListView = CType(GetType(TTEditListView).GetProperty("MyList", flags).GetValue(list, Nothing), ListView)
+                rows.EnsureVisible(rows.Items.Count - 1)
+                GetType(Control).GetMethod("OnMouseWheel", flags).Invoke(rows, {New MouseEventArgs(MouseButtons.None, 0, 10, 10, -120)})
+                Assert.True(rows.TopItem.Index > 100)
+                Assert.Equal(rows.TopItem.Index, CType(GetType(TTEditListView).GetProperty("VScrollBar1", flags).GetValue(list, Nothing), VScrollBar).Value)
                 f.Close()
             End Sub)
         Assert.Contains("Port=2" & vbCrLf, File.ReadAllText(ini))
@@ -165,6 +177,30 @@ Public Class MenuEditorTests
                 Dim result As String = MctcFiles.Save(Path.Combine(w.Root, "r.res"), MctcFiles.Text(".acc"))
                 NewList().LoadAccFileListView(result, "", "", TTVehicle.enVehicleType.LIGHT_VEHICLE)
                 Assert.True(File.Exists(result))
+                f.Close()
+            End Sub)
+        ' With its MCTC 1 twin, a date whose year goes to the twin may be shorter than a full date, and a digit sum skips a letter.
+        Dim t As New MctcFiles()
+        TTCommonAccPre.CheckFileDirAcc = t.CheckDir
+        TTCommonAccPre.CheckFileDirAc2 = t.CheckDir
+        TTCommonAccPre.MctcIniFileName = t.MctcIni
+        TTCommonAccPre.FileCompareAccAc2Path = MctcFiles.Save(Path.Combine(t.Root, "CompareAccAc2.txt"), "[Prenotazione_DataAccettazione]|@YEAR=|[Prenotazione_Linea]|@DIGITS_SUM=|[SpecialComparerSection]|Prenotazione_DataAccettazione=DatiLibrettoVeicolo_Anno|Prenotazione_Linea=Prenotazione_Linea|")
+        Dim twinned As String = t.Write(".AC2")
+        t.Write(".ACC")
+        Run(Sub()
+                Dim list As TTEditListView = NewList()
+                list.ListType = TTEditListView.ListTypeEn.ACC_AC2
+                Dim f As Form = Stage("L11-twin", New Size(720, 520), list)
+                list.LoadAccFileListView(twinned, t.CheckDir, t.MctcIni, TTVehicle.enVehicleType.LIGHT_VEHICLE)
+                Dim combo As ComboBox = EditRow(list, "DataAccettazione")
+                combo.Text = "0101"
+                GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(list, {New KeyPressEventArgs(ChrW(13))})
+                Assert.Equal("0101", list.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "DataAccettazione").SubItems(2).Text)
+                combo = EditRow(list, "Linea")
+                combo.Text = "1x2"
+                GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(list, {New KeyPressEventArgs(ChrW(13))})
+                Assert.Equal("3", list.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Linea").SubItems(2).Text)
+                list.CloseFile()
                 f.Close()
             End Sub)
     End Sub
@@ -219,6 +255,9 @@ Public Class MenuEditorTests
                 Assert.Equal(TTDeviceConfig.LEVEL_PASSWORD.PWD_SECOND_LEVEL, CType(bench.PasswordLevel, TTDeviceConfig.LEVEL_PASSWORD))
                 Part(Of RadioButton)(bench, "RdBtn1").Checked = True
                 bench.SaveDeviceConfigurations()
+                ' On a machine without serial ports the port list is empty: the save goes on and keeps the stored port.
+                Part(Of ComboBox)(bench, "CmbSerialPortDevice1").Items.Clear()
+                bench.SaveDeviceConfigurations()
                 ' A column shows at most its five buttons.
                 Dim six As New Specialized.StringCollection From {"A", "B", "C", "D", "E", "F"}
                 bench.Text_ForRdBtnDevices = six
@@ -234,7 +273,7 @@ Public Class MenuEditorTests
                 GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Part(Of Label)(bare, "LblLanguage"), {EventArgs.Empty})
                 f.Close()
             End Sub)
-        Assert.Equal({True}, saved.ToArray())
+        Assert.Equal({True, True}, saved.ToArray())
         Assert.Contains("TestProcedure=DEU" & vbCrLf, File.ReadAllText(Path.Combine(dir, "CFG", "Bench.ini")))
         Dim deu As String = File.ReadAllText(Path.Combine(dir, "CFG", "BenchDEU.ini"))
         For Each line In {"ProgramLanguage=ENG", "Demo=Y", "Com=1", "Name=DevA"}

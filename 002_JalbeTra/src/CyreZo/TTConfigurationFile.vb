@@ -1281,7 +1281,11 @@ Bye2:
                                 Dim NewValueIndex As Integer = 0
                                 Dim i As Integer = 0
                                 Do
-                                    If TmpValue.TypeValue.Chars(FileIndex) <> "d" And TmpValue.TypeValue.Chars(FileIndex) <> "M" And _
+                                    If TmpValue.TypeValue.Chars(FileIndex) = TmpValue.Value.Chars(NewValueIndex) Then
+                                        FileIndex += 1
+                                        NewValueIndex += 1
+                                        i += 1
+                                    ElseIf TmpValue.TypeValue.Chars(FileIndex) <> "d" And TmpValue.TypeValue.Chars(FileIndex) <> "M" And _
                                     TmpValue.TypeValue.Chars(FileIndex) <> "y" And Not Char.IsDigit(TmpValue.TypeValue.Chars(FileIndex)) Then
                                         FileValue = FileValue.Remove(i, 1)
                                         FileIndex += 1

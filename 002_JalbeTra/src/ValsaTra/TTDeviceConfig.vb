@@ -1604,8 +1604,9 @@ Public Class TTDeviceConfig
         If FirstSerialPortEnable_Var = True Then
             strAfterSaved = AppXXX.Item(SECTION_FOR_COM1, COM1)
             If AppXXX.ContainsErrorsOrWarnings Then ExistErrorOrAlert = True
-            ' The INI holds only the port number; for example, "COM12" is stored as "12".
-            AppXXX.Item(SECTION_FOR_COM1, COM1) = CmbSerialPortDevice1.SelectedItem.ToString.Replace("COM", "")
+            ' The INI holds only the port number; for example, "COM12" is stored as "12". With no
+            ' port chosen, as on a machine without serial ports, the stored port is kept.
+            If CmbSerialPortDevice1.SelectedItem IsNot Nothing Then AppXXX.Item(SECTION_FOR_COM1, COM1) = CmbSerialPortDevice1.SelectedItem.ToString.Replace("COM", "")
         End If
 
         ' The second port is written only when the section exists and already holds the COM2
@@ -1613,7 +1614,7 @@ Public Class TTDeviceConfig
         If ActiveSecondSerialPort AndAlso AppXXX.ContainsKey(SECTION_FOR_COM2) AndAlso AppXXX.Item(SECTION_FOR_COM2).Contains(COM2) = True Then
             strAfterSaved = AppXXX.Item(SECTION_FOR_COM2, COM2)
             If AppXXX.ContainsErrorsOrWarnings Then ExistErrorOrAlert = True
-            AppXXX.Item(SECTION_FOR_COM2, COM2) = CmbSerialPortDevice2.SelectedItem.ToString.Replace("COM", "")
+            If CmbSerialPortDevice2.SelectedItem IsNot Nothing Then AppXXX.Item(SECTION_FOR_COM2, COM2) = CmbSerialPortDevice2.SelectedItem.ToString.Replace("COM", "")
         End If
 
         If NumOfDevices > 0 Then

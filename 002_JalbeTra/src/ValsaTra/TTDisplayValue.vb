@@ -94,6 +94,7 @@ Partial Public Class TTDisplayValue
         End Get
         Set(ByVal value As Font)
             m_MeasureUnitExpFootFont = value
+            Me.RedrawControl()
             Me.Invalidate()
         End Set
     End Property
@@ -264,6 +265,7 @@ Partial Public Class TTDisplayValue
         End Get
         Set(ByVal value As Font)
             m_MeasureUnitExpFootFont = value
+            Me.RedrawControl()
             Me.Invalidate()
         End Set
     End Property
@@ -384,6 +386,7 @@ Partial Public Class TTDisplayValue
         End Get
         Set(ByVal value As Font)
             m_measureUnitFont = value
+            Me.RedrawControl()
             Me.Invalidate()
         End Set
     End Property

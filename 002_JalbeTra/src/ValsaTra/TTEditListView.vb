@@ -256,6 +256,7 @@ Public Class TTEditListView
         For i = 1 To Me.MyList.Columns.Count - 1
             Dim MySubItem As ListViewItem.ListViewSubItem
             MySubItem = New ListViewItem.ListViewSubItem(MyList.Items(Me.MyList.Items.Count - 1), String.Empty)
+            MyList.Items(Me.MyList.Items.Count - 1).SubItems.Add(MySubItem)
         Next
 
 
@@ -275,6 +276,7 @@ Public Class TTEditListView
             For j = Value.SubItems.Count To Me.MyList.Columns.Count - 1
                 Dim MySubItem As ListViewItem.ListViewSubItem
                 MySubItem = New ListViewItem.ListViewSubItem(MyList.Items(Me.MyList.Items.Count - 1), String.Empty)
+                MyList.Items(Me.MyList.Items.Count - 1).SubItems.Add(MySubItem)
             Next
         End If
 
@@ -997,9 +999,9 @@ Public Class TTEditListView
                     TTFileMCTC.AliasAccFileMCTC(ListOfReadValues, ListOfWriteValues) = EntryValue
 
                 Case CyreZo.TTAccPre2File.CheckType.YEAR
-                    ' The value needs at least 8 characters, or Substring throws. Example:
-                    ' "12345678" gives "5678".
-                    YearParam = EntryValue.Substring(4, 4)
+                    ' Example: "12345678" gives "5678". A value shorter than 8 characters is
+                    ' passed on as it is, as CompareAccAc2Files expects it in the twin.
+                    YearParam = If(EntryValue.Length >= 8, EntryValue.Substring(4, 4), EntryValue)
                     For Each myItem As ListViewItem In MyList.Items
                         If myItem.SubItems.Count = 3 Then
                             If myItem.SubItems(0).Text = EntryName Then
@@ -1029,15 +1031,15 @@ Public Class TTEditListView
                 Case CyreZo.TTAccPre2File.CheckType.DIGITS_SUM
                     Dim sum As Integer = 0
                     Dim Digit As String = EntryValue
-                    ' Only upper-case S and N are mapped to 1 and 0. Any other non-digit makes
-                    ' Convert.ToInt32 throw. Example: "SNS2" gives 1+0+1+2 = 4, and an empty value
-                    ' gives "0".
+                    ' Only upper-case S and N are mapped to 1 and 0, and any other non-digit is
+                    ' skipped, as CompareAccAc2Files counts it. Example: "SNS2" gives 1+0+1+2 = 4,
+                    ' and an empty value gives "0".
                     Digit = Digit.Replace("S", "1")
                     Digit = Digit.Replace("N", "0")
 
                     Dim i As Integer
                     For i = 0 To Digit.Length - 1
-                        sum += System.Convert.ToInt32(Digit(i).ToString)
+                        If Char.IsDigit(Digit(i)) Then sum += System.Convert.ToInt32(Digit(i).ToString)
                     Next
                     Digit = sum.ToString
 
@@ -1204,8 +1206,10 @@ Public Class TTEditListView
     End Sub
 
     Private Sub TTEditListView_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
-        ' This re-docks the scrollbar and also puts Maximum back to 100.
+        ' This re-docks the scrollbar, and the range is set back to end at the last row, as the
+        ' loaders leave it.
         SetScrollBar()
+        If MyList.Items.Count > 0 Then VScrollBar1.Maximum = MyList.Items.Count - 1
     End Sub
 
 #End Region

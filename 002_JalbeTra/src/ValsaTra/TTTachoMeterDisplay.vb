@@ -361,29 +361,18 @@ Public Class TTTachoMeterDisplay
         a = 0.0!
         Tmp = -1
 
-        ' Only text made entirely of digits is drawn. A sign, separator or space leaves Tmp at 0
-        ' and the ring empty, whatever NumericValue holds.
-        For Each c As Char In Me.Value
-            If Not Char.IsNumber(c) Then
-                Tmp = 0
-                Exit For
-            End If
-        Next
-
+        ' An empty text leaves the ring empty. Otherwise the ring follows NumericValue, which the
+        ' Value setter parsed with this display's separator and clamped to the limits.
         If Tmp = -1 AndAlso Me.Value.Length = 0 Then
             Tmp = 0
-        End If
-
-        If Tmp = -1 Then
-            Tmp = CInt(Me.Value)
         End If
 
         If Tmp = 0 Then
             CurrentAngleForValue = 0
         Else
-            ' Maps the integer value onto the 299-degree arc, measured against the maximum label
-            ' text. For example, value 5 with maximum 10 gives 149.5 degrees.
-            CurrentAngleForValue = (LenhOfArc * Tmp) / CInt(Me.MaximumValue)
+            ' Maps the value's place between minimum and maximum onto the 299-degree arc. For
+            ' example, value 75 with limits 50 and 100 gives 149.5 degrees.
+            CurrentAngleForValue = (LenhOfArc * (NumericValue - MinValue)) / (MaxValue - MinValue)
         End If
 
         ' Steps of 3.6 degrees give 100 segments. Angle 0 points right and positive angles turn
@@ -445,6 +434,8 @@ Public Class TTTachoMeterDisplay
             X = 0
         End If
         MeasureUnitLabel.Left = X
+        vGraphics.Dispose()
+        vPicture.Dispose()
     End Sub
 
     Private Sub ReloadMinimumAndMaximumPosition()
