@@ -98,11 +98,21 @@ Public Class MenuEditorTests
         End Try
     End Sub
 
+    ''' <summary>The list view inside the editor.</summary>
+    Private Shared Function Rows(list As TTEditListView) As ListView
+        Return CType(GetType(TTEditListView).GetProperty("MyList", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(list, Nothing), ListView)
+    End Function
+
+    ''' <summary>Presses Enter in the editor, as the keyboard does.</summary>
+    Private Shared Sub PressEnter(list As TTEditListView)
+        GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(list, {New KeyPressEventArgs(ChrW(13))})
+    End Sub
+
     ''' <summary>Clicks the value column of a row, as the mouse does, and gives the combo it opens.</summary>
     Private Shared Function EditRow(list As TTEditListView, entry As String) As ComboBox
         Dim row As ListViewItem = list.Items.Cast(Of ListViewItem).First(Function(i) i.Text = entry)
         Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
-        CType(GetType(TTEditListView).GetProperty("MyList", flags).GetValue(list, Nothing), ListView).Focus()
+        Rows(list).Focus()
         GetType(Control).GetMethod("OnMouseDown", flags).Invoke(list, {New MouseEventArgs(MouseButtons.Left, 1, list.Columns(0).Width + 20, row.Bounds.Y + 3, 0)})
         Return CType(GetType(TTEditListView).GetProperty("ComboToShowColumn1", flags).GetValue(list, Nothing), ComboBox)
     End Function
@@ -129,13 +139,13 @@ Public Class MenuEditorTests
                 Dim combo As ComboBox = EditRow(list, "Main")
                 Assert.False(combo.Visible)
                 list.Items(0).Selected = True
-                GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(list, {New KeyPressEventArgs(ChrW(13))})
+                PressEnter(list)
                 Assert.False(combo.Visible)
                 combo = EditRow(list, "Port")
                 Assert.True(combo.Visible)
                 Assert.Equal({"1", "2"}, combo.Items.Cast(Of Object).Select(Function(o) o.ToString()).ToArray())
                 combo.Text = "2"
-                GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(list, {New KeyPressEventArgs(ChrW(13))})
+                PressEnter(list)
                 Assert.False(combo.Visible)
                 Assert.Empty(list.SaveAllData().Cast(Of TTErrorClass))
                 ' A row a caller adds has a cell in each column. Past a hundred rows and a resize, the wheel still reaches the last ones.
@@ -145,11 +155,11 @@ Public Class MenuEditorTests
                 Assert.Equal(3, list.Items(list.Items.Count - 1).SubItems.Count)
                 list.Height -= 10
                 Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
-                Dim rows As ListView = CType(GetType(TTEditListView).GetProperty("MyList", flags).GetValue(list, Nothing), ListView)
-                rows.EnsureVisible(rows.Items.Count - 1)
-                GetType(Control).GetMethod("OnMouseWheel", flags).Invoke(rows, {New MouseEventArgs(MouseButtons.None, 0, 10, 10, -120)})
-                Assert.True(rows.TopItem.Index > 100)
-                Assert.Equal(rows.TopItem.Index, CType(GetType(TTEditListView).GetProperty("VScrollBar1", flags).GetValue(list, Nothing), VScrollBar).Value)
+                Dim view As ListView = Rows(list)
+                view.EnsureVisible(view.Items.Count - 1)
+                GetType(Control).GetMethod("OnMouseWheel", flags).Invoke(view, {New MouseEventArgs(MouseButtons.None, 0, 10, 10, -120)})
+                Assert.True(view.TopItem.Index > 100)
+                Assert.Equal(view.TopItem.Index, CType(GetType(TTEditListView).GetProperty("VScrollBar1", flags).GetValue(list, Nothing), VScrollBar).Value)
                 f.Close()
             End Sub)
         Assert.Contains("Port=2" & vbCrLf, File.ReadAllText(ini))
@@ -194,11 +204,11 @@ Public Class MenuEditorTests
                 list.LoadAccFileListView(twinned, t.CheckDir, t.MctcIni, TTVehicle.enVehicleType.LIGHT_VEHICLE)
                 Dim combo As ComboBox = EditRow(list, "DataAccettazione")
                 combo.Text = "0101"
-                GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(list, {New KeyPressEventArgs(ChrW(13))})
+                PressEnter(list)
                 Assert.Equal("0101", list.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "DataAccettazione").SubItems(2).Text)
                 combo = EditRow(list, "Linea")
                 combo.Text = "1x2"
-                GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(list, {New KeyPressEventArgs(ChrW(13))})
+                PressEnter(list)
                 Assert.Equal("3", list.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Linea").SubItems(2).Text)
                 list.CloseFile()
                 f.Close()

@@ -47,7 +47,6 @@ Public Class TTTachoMeterDisplay
     ''' degrees.
     ''' </summary>
     Dim LenhOfArc As Integer = (AngMin + (360 - AngMax))
-    Dim Tmp As Int32 = -1
     Dim shadowAngle As Integer = 75
     Dim a As Single = 0.0!
     Dim CurrentAngleForValue As Double
@@ -357,17 +356,12 @@ Public Class TTTachoMeterDisplay
         Dim XPos As Single = 0.0!
         Dim YPos As Single = 0.0!
 
-        ' a and Tmp are fields, so they have to be reset at every paint.
+        ' a is a field, so it has to be reset at every paint.
         a = 0.0!
-        Tmp = -1
 
         ' An empty text leaves the ring empty. Otherwise the ring follows NumericValue, which the
         ' Value setter parsed with this display's separator and clamped to the limits.
-        If Tmp = -1 AndAlso Me.Value.Length = 0 Then
-            Tmp = 0
-        End If
-
-        If Tmp = 0 Then
+        If Me.Value.Length = 0 Then
             CurrentAngleForValue = 0
         Else
             ' Maps the value's place between minimum and maximum onto the 299-degree arc. For
